@@ -1,0 +1,114 @@
+Namespace DataProviderMySql
+
+''' <summary>
+''' The debugger view shows the id, the table name and the object name, so tables can be told apart
+''' in a list while debugging.
+''' </summary>
+<DebuggerDisplay("TableDefinition: {m_Id} {m_Name} {m_ObjectName}")>
+Public Class TableDefinition
+  Implements ITableDefinition
+#Region "Fields"
+  Private m_Id As Integer
+  Private m_Name As String
+  Private m_ObjectName As String
+  ''' <summary>
+  ''' Columns has no initializer and stays Nothing until it is assigned, unlike Relations and
+  ''' ImplementsTemplates.
+  ''' </summary>
+  Private m_Columns As IList(Of IColumnDefinition)
+  Private m_Include As Boolean
+#End Region
+
+#Region "Properties"
+
+  Public Property Include As Boolean Implements ITableDefinition.Include
+    Get
+      Return m_Include
+    End Get
+    Set(value As Boolean)
+      m_Include = value
+    End Set
+  End Property
+
+  Public Property Id As Integer Implements ITableDefinition.Id
+    Get
+      Return m_Id
+    End Get
+    Set(value As Integer)
+      m_Id = value
+    End Set
+  End Property
+
+  Public Property Name As String Implements ITableDefinition.Name
+    Get
+      Return m_Name
+    End Get
+    Set(value As String)
+      m_Name = value
+    End Set
+  End Property
+
+  Public Property ObjectName As String Implements ITableDefinition.ObjectName
+    Get
+      Return m_ObjectName
+    End Get
+    Set(value As String)
+      m_ObjectName = value
+    End Set
+  End Property
+
+  Public Property Columns As IList(Of IColumnDefinition) Implements ITableDefinition.Columns
+    Get
+      Return m_Columns
+    End Get
+    Set(value As IList(Of IColumnDefinition))
+      m_Columns = value
+    End Set
+  End Property
+
+  Private m_Template As TemplateInfo
+  ''' <summary>
+  ''' ObjectTemplate is not part of ITableDefinition, so it is only reachable through a
+  ''' TableDefinition reference.
+  ''' </summary>
+  Public Property ObjectTemplate As TemplateInfo
+    Get
+      Return m_Template
+    End Get
+    Set(value As TemplateInfo)
+      m_Template = value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Starts as an empty list so callers can add templates without a null check; the setter replaces
+  ''' the list itself.
+  ''' </summary>
+  Private m_ImplementsTemplates As IList(Of TemplateInfo) = New List(Of TemplateInfo)
+  Public Property ImplementsTemplates As IList(Of TemplateInfo) Implements ITableDefinition.ImplementsTemplates
+    Get
+      Return m_ImplementsTemplates
+    End Get
+    Set(value As IList(Of TemplateInfo))
+      m_ImplementsTemplates = value
+    End Set
+  End Property
+
+  ''' <summary>
+  ''' Starts empty for the same reason; assigning a list stores that reference, not a copy.
+  ''' </summary>
+  Private m_Relations As IList(Of IForeignKeyDefinition) = New List(Of IForeignKeyDefinition)
+  Public Property Relations As IList(Of IForeignKeyDefinition) Implements ITableDefinition.Relations
+    Get
+      Return m_Relations
+    End Get
+    Set(value As IList(Of IForeignKeyDefinition))
+      m_Relations = value
+    End Set
+  End Property
+
+#End Region
+
+
+End Class
+End Namespace

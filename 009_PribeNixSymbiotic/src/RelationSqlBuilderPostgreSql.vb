@@ -1,0 +1,15 @@
+''' <summary>
+''' Uses the SQL Server relation SQL unchanged, with the SQL builder supplied by the factory.
+''' </summary>
+Public Class RelationSqlBuilderPostgreSql
+    Inherits RelationSqlBuilderSqlServer
+
+#Region "Constructor(s)"
+
+    Public Sub New(factory As IDatabaseTypesFactory)
+        MyBase.New(factory, factory.CreatedSqlBuilder)
+    End Sub
+
+#End Region
+
+End Class
