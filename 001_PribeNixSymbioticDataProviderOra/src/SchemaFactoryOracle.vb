@@ -17,9 +17,9 @@ Public Class SchemaFactoryOracle
         m_DBTypesFactory = New DatabaseTypesFactoryOracle
     End Sub
 
-    Public ReadOnly Property DatabaseType() As Constants.DatabaseType Implements ISchemaFactory.DatabaseType
+    Public ReadOnly Property DatabaseType() As DatabaseType Implements ISchemaFactory.DatabaseType
         Get
-            Return Constants.DatabaseType.Oracle
+            Return DatabaseType.Oracle
         End Get
     End Property
 
@@ -227,7 +227,7 @@ Public Class TableDefinition
         End Set
     End Property
 
-    Public Property ObjectTemplate() As TemplateInfo
+    Public Property ObjectTemplate() As TemplateInfo Implements ITableDefinition.ObjectTemplate
         Get
             Return m_Template
         End Get

@@ -54,6 +54,7 @@ Public Class ColumnDefinition
     End Property
 
 
+    <DatabaseColumnAttribute("name")> _
     Public Property ColumnName As String Implements IColumnDefinition.ColumnName
         Get
             Return m_ColumnName
@@ -213,6 +214,7 @@ Public Class ColumnDefinition
     End Property
 
 
+    <DatabaseColumnAttribute("is_identity")> _
     Public Property IsIdentityColumn As Boolean Implements IColumnDefinition.IsIdentityColumn
         Get
             Return m_IsIdentityColumn

@@ -71,6 +71,7 @@ Public Class ForeignKeyDefinition
       End Set
   End Property
 
+  <DatabaseColumnAttribute("ParentTable")> _
   Public Property ParentTableName As String Implements IForeignKeyDefinition.ParentTableName
       Get
           Return m_ParentTableName
@@ -80,6 +81,7 @@ Public Class ForeignKeyDefinition
       End Set
   End Property
 
+  <DatabaseColumnAttribute("referenced_column_id")> _
   Public Property ReferenceColumnId As Integer Implements IForeignKeyDefinition.ReferenceColumnId
       Get
           Return m_ReferenceColumnId
@@ -89,6 +91,7 @@ Public Class ForeignKeyDefinition
       End Set
   End Property
 
+  <DatabaseColumnAttribute("ReferencedTableId")> _
   Public Property ReferenceTableId As Integer Implements IForeignKeyDefinition.ReferenceTableId
       Get
           Return m_ReferenceTableId
@@ -98,6 +101,7 @@ Public Class ForeignKeyDefinition
       End Set
   End Property
 
+  <DatabaseColumnAttribute("ReferencedTable")> _
   Public Property ReferenceTableName As String Implements IForeignKeyDefinition.ReferenceTableName
       Get
           Return m_ReferenceTableName
@@ -112,6 +116,7 @@ Public Class ForeignKeyDefinition
   ''' Names are stored as given; nothing checks them against ParentColumnId or
   ''' ReferenceColumnId.
   ''' </summary>
+  <DatabaseColumnAttribute("child_col")> _
   Public Property RelationChildColumnName As String Implements IForeignKeyDefinition.RelationChildColumnName
       Get
           Return m_ChildColumnName
@@ -122,6 +127,7 @@ Public Class ForeignKeyDefinition
   End Property
 
 
+  <DatabaseColumnAttribute("parent_col")> _
   Public Property RelationParentColumnName As String Implements IForeignKeyDefinition.RelationParentColumnName
       Get
           Return m_ParentColumnName

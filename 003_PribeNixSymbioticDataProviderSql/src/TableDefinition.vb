@@ -76,11 +76,7 @@ Public Class TableDefinition
         End Set
     End Property
 
-    ''' <summary>
-    ''' The property is named ObjectTemplate here but implements ITableDefinition.Template, so
-    ''' callers using the interface see it as Template.
-    ''' </summary>
-    Public Property ObjectTemplate() As Symbiotic.TemplateInfo Implements Symbiotic.ITableDefinition.Template
+    Public Property ObjectTemplate() As Symbiotic.TemplateInfo Implements Symbiotic.ITableDefinition.ObjectTemplate
         Get
             Return m_Template
         End Get

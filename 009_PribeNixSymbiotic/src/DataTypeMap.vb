@@ -172,7 +172,7 @@ Public Class DataTypeMap
 
             ' Only one of these three branches can add m7, so DateTime is never added twice. Any
             ' other DateTimeType value adds no DateTime entry for SQL Server.
-            If databaseType = DatabaseType.SqlServer Then
+            If databaseType = DatabaseType.MSSqlServer Then
 
                 If defaultDateTimeType = DateTimeType.DateTime Then
                     m7 = CreateDataTypeMap(DbType.DateTime, GetType(DateTime))

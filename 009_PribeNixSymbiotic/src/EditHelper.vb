@@ -53,7 +53,7 @@ Public Class EditHelper
     Public Sub EditBegin()
 
         ' get the properties from the underlying object
-        Dim ol As ObjectReflector = m_factory.CreateObjectDatabaseMapper
+        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
         ' Columns are fetched again on each call, so all edit methods must see the same mapped
         ' property names.
         Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
@@ -90,7 +90,7 @@ Public Class EditHelper
     Public Sub EditEnd()
 
         ' get the properties from the underlying object
-        Dim ol As ObjectReflector = m_factory.CreateObjectDatabaseMapper()
+        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper()
         Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
 
         ' EditBegin must have run first, because the indexer throws KeyNotFoundException for a
@@ -119,7 +119,7 @@ Public Class EditHelper
     ''' </summary>
     Public Sub EditCancel()
 
-        Dim ol As ObjectReflector = m_factory.CreateObjectDatabaseMapper
+        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
         Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
 
         ' Restores only OldValue. NewValue and the recorded changes are left unchanged.
@@ -157,7 +157,7 @@ Public Class EditHelper
 
         ' get the properties from the underlying object
 
-        Dim ol As ObjectReflector = m_factory.CreateObjectDatabaseMapper
+        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
         Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
 
         For i As Integer = 0 To cs.Count - 1

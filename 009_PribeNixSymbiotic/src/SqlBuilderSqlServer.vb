@@ -407,7 +407,7 @@ Imports System.Text
 
         builder.Append(" where ")
 
-		Dim temp As ISqlAppender = Factory.CreateSqlAppender
+		Dim temp As ISqlValueAppender = Factory.CreateSqlAppender
 
 		Dim count As Integer
 

@@ -67,11 +67,7 @@ Public Class TableDefinition
   End Property
 
   Private m_Template As TemplateInfo
-  ''' <summary>
-  ''' ObjectTemplate is not part of ITableDefinition, so it is only reachable through a
-  ''' TableDefinition reference.
-  ''' </summary>
-  Public Property ObjectTemplate As TemplateInfo
+  Public Property ObjectTemplate As TemplateInfo Implements ITableDefinition.ObjectTemplate
     Get
       Return m_Template
     End Get

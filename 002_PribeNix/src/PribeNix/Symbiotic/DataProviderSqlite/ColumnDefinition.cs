@@ -44,6 +44,7 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
         public int ColumnId { get => m_ColumnId; set => m_ColumnId = value; }
         [DatabaseColumnAttribute("cid")]
         public Int64 ConvertColumnId { get => m_ColumnId; set => m_ColumnId = checked((int) value); }
+        [DatabaseColumnAttribute("name")]
         public string ColumnName { get => m_ColumnName; set => m_ColumnName = value; }
         public bool Include { get => m_Include; set => m_Include = value; }
         public string PropertyName { get => m_PropertyName; set => m_PropertyName = value; }

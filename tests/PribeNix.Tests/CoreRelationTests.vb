@@ -1,0 +1,147 @@
+Imports PribeNix.Symbiotic
+Imports PribeNix.Symbiotic.DataProviderOracle
+Imports PribeNix.Symbiotic.DataProviderSqlServer
+
+<DatabaseTable("rel_order")>
+Public Class RelOrder
+    <DatabaseColumn("order_id", IsPrimaryKey:=True)>
+    Public Property Id As Integer
+    <DatabaseColumn("total")>
+    Public Property Total As Decimal
+End Class
+
+<DatabaseTable("rel_profile")>
+Public Class RelProfile
+    <DatabaseColumn("profile_id", IsPrimaryKey:=True)>
+    Public Property Id As Integer
+    <DatabaseColumn("nickname")>
+    Public Property Nickname As String
+End Class
+
+<DatabaseTable("rel_tag")>
+Public Class RelTag
+    <DatabaseColumn("tag_id", IsPrimaryKey:=True)>
+    Public Property Id As Integer
+    <DatabaseColumn("label")>
+    Public Property Label As String
+End Class
+
+<DatabaseTable("rel_customer")>
+Public Class RelCustomer
+    Implements IPerformanceTracking, IChangeTrackingSupport
+
+    <DatabaseColumn("customer_id", IsPrimaryKey:=True, IsIdentityColumn:=True)>
+    Public Property Id As Integer
+    <DatabaseColumn("name")>
+    Public Property Name As String
+    <DatabaseRelationOneToMany("rel_order", "customer_id")>
+    Public Property Orders As New List(Of RelOrder)
+    <DatabaseRelationOneToOne("rel_profile", "customer_id")>
+    Public Property Profile As RelProfile
+    <DatabaseRelationTable("rel_customer_tag")>
+    Public Property Tags As List(Of RelTag)
+    <DatabaseRelationOneToMany("rel_order", "customer_id", Nothing, True)>
+    Public Property DeferredOrders As List(Of RelOrder)
+
+    Public ReadOnly Property PerformanceItems As New List(Of IPerformanceItem)
+    Public ReadOnly Property PerformanceTrackingOn As Boolean Implements IPerformanceTracking.PerformanceTrackingOn
+        Get
+            Return True
+        End Get
+    End Property
+    Public Sub AddPerformanceItem(item As IPerformanceItem) Implements IPerformanceTracking.AddPerformanceItem
+        PerformanceItems.Add(item)
+    End Sub
+End Class
+
+<DatabaseTable("rel_customer")>
+Public Class RelOrphanCustomer
+    <DatabaseColumn("customer_id", IsPrimaryKey:=True)>
+    Public Property Id As Integer
+    <DatabaseRelationOneToMany("rel_order", "customer_id", RelationSql:="select order_id, total, 99 as RelationParentId from rel_order")>
+    Public Property Orders As List(Of RelOrder)
+End Class
+
+Public Class CoreRelationTests
+
+    Shared Sub New()
+        Execute("drop table if exists rel_customer_tag, rel_tag, rel_profile, rel_order, rel_customer",
+                "create table rel_customer (customer_id integer primary key, name varchar(20))",
+                "create table rel_order (order_id integer primary key, customer_id bigint, total numeric(8,2))",
+                "create table rel_profile (profile_id integer primary key, customer_id integer, nickname varchar(20))",
+                "create table rel_tag (tag_id integer primary key, label varchar(20))",
+                "create table rel_customer_tag (customer_id integer, tag_id integer)",
+                "insert into rel_customer values (1, 'Ann'), (2, 'Bob'), (3, 'Cy')",
+                "insert into rel_order values (10, 1, 5), (11, 1, 6), (12, 2, 7)",
+                "insert into rel_profile values (20, 2, 'bobby')",
+                "insert into rel_tag values (30, 'new'), (31, 'vip')",
+                "insert into rel_customer_tag values (1, 30), (1, 31), (3, 31)")
+    End Sub
+
+    Private Shared Function LoadCustomers(Of T)(factory As IDatabaseTypesFactory) As IList(Of T)
+        Dim query = factory.CreateSqlQuery("select * from rel_customer order by customer_id", "customers")
+        Return factory.CreateObjectLoader().ObtainItems(Of T)(factory, query)
+    End Function
+
+    <Fact>
+    Public Sub ParentsLoadWithTheirChildren()
+        Dim factory As New RecordingPostgreSqlFactory With {.ShouldTraceSql = True}
+        Dim customers = LoadCustomers(Of RelCustomer)(factory)
+
+        Assert.Equal({10, 11}, customers(0).Orders.Select(Function(o) o.Id).OrderBy(Function(i) i))
+        Assert.Equal(7D, customers(1).Orders.Single().Total)
+        Assert.Empty(customers(2).Orders)
+        Assert.Equal("bobby", customers(1).Profile.Nickname)
+        Assert.Null(customers(0).Profile)
+        Assert.Equal({"new", "vip"}, customers(0).Tags.Select(Function(t) t.Label).OrderBy(Function(l) l))
+        Assert.Equal("vip", customers(2).Tags.Single().Label)
+        Assert.Null(customers(1).Tags)
+        Assert.Null(customers(0).DeferredOrders)
+        Assert.Equal(3, factory.Traced.Where(Function(t) t.StartsWith("ProcessRelationSql")).Count())
+    End Sub
+
+    <Fact>
+    Public Sub EachAttachedChildGetsAStoppedPerformanceItem()
+        Dim customers = LoadCustomers(Of RelCustomer)(New RecordingPostgreSqlFactory)
+        Assert.Equal(4, customers(0).PerformanceItems.Count)
+        Assert.Equal(2, customers(1).PerformanceItems.Count)
+        Assert.All(customers.SelectMany(Function(c) c.PerformanceItems), Sub(p) Assert.NotEqual(Date.MinValue, p.TimeEnd))
+    End Sub
+
+    <Fact>
+    Public Sub ChildWithoutItsParentIsRefused()
+        Assert.Throws(Of DatabaseParentChildRelationException)(Sub() LoadCustomers(Of RelOrphanCustomer)(New RecordingPostgreSqlFactory))
+    End Sub
+
+    <Fact>
+    Public Sub OracleInListSplitsPast200Keys()
+        Dim factory As New DatabaseTypesFactoryOracle
+        Dim parents As New List(Of Object)(Enumerable.Range(1, 450).Select(Function(i) New RelOrder With {.Id = i}))
+        Dim key = ObjectReflector.ObtainPrimaryKeyColumns(factory, parents(0)).Single()
+        Dim sql = factory.CreateRelationSQLBuilder().BuildIn(parents, key)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(sql, " \) or order_id in \(").Count)
+        Assert.Contains("201 ) or order_id in (202, 203", sql.Replace(Environment.NewLine, ""))
+    End Sub
+
+    <Fact>
+    Public Sub InsertForAChangeTrackingAdapterMapsItsValue()
+        Dim sqlServer As New DatabaseTypesFactorySqlServer
+        Dim insert = New SqlBuilderSqlServer(sqlServer).CreateInsertTrack(New ChangeTrackingAdapter(sqlServer, New RelCustomer))
+        Assert.Equal(" Insert into rel_customer  ( name )  values  ( @Name ) ;Select SCOPE_IDENTITY() as id", insert)
+
+        Dim oracle As New DatabaseTypesFactoryOracle
+        Dim oracleInsert = New SqlBuilderOracle(oracle).CreateInsertTrack(New OracleChangeTrackingAdapter(oracle, New RelCustomer))
+        Assert.Contains(":xId", oracleInsert)
+        Assert.DoesNotContain("nextval", oracleInsert)
+        Assert.Contains("nextval", New SqlBuilderOracle(oracle).CreateInsert(GetType(RelCustomer)))
+    End Sub
+
+    <Fact>
+    Public Sub OracleAdapterTakesItsColumnsFromTheFactorysMapper()
+        Dim oracle As New DatabaseTypesFactoryOracle
+        Dim columns = New OracleChangeTrackingAdapter(oracle, New RelCustomer).ObtainColumns()
+        Assert.Equal({"customer_id", "name"}, columns.Select(Function(c) c.DatabaseColumnName).OrderBy(Function(n) n))
+        Assert.All(columns, Sub(c) Assert.Equal("rel_customer_sn", c.SequenceName))
+    End Sub
+
+End Class
