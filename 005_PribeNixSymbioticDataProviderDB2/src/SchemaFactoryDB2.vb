@@ -2,7 +2,7 @@ Imports PribeNix.Symbiotic.CoreInterfaces
 Imports PribeNix.Symbiotic.NetStandard.CoreImplementations
 
 Public Class SchemaFactoryDB2
-    Implements PribeNix.Symbiotic.CoreInterfaces.ISchemaFactory
+    Implements ISchemaFactory
 
     'placed here so we can adjust over time.  As this is an abstract of the database cache table (from Symbiotic Database Module) we need to write code here.
     'we don't want to invest too much time in this here effort, hence minimal design and documentation effort
@@ -12,7 +12,7 @@ Public Class SchemaFactoryDB2
 
     Public ReadOnly Property DatabaseType As DatabaseType Implements ISchemaFactory.DatabaseType
         Get
-            Return DatabaseType.DB2
+            Return DatabaseType.DB2LUW
         End Get
     End Property
 

@@ -67,11 +67,7 @@ Public Class TableDefinition
         End Set
     End Property
 
-    ''' <summary>
-    ''' Not part of ITableDefinition, so it can only be reached through the concrete TableDefinition
-    ''' type.
-    ''' </summary>
-    Public Property ObjectTemplate As TemplateInfo
+    Public Property ObjectTemplate As TemplateInfo Implements ITableDefinition.ObjectTemplate
         Get
             Return m_Template
         End Get

@@ -100,10 +100,8 @@ Public Class TableDefinition
     ''' <summary>
     ''' Template to apply to object.
     ''' </summary>
-    Public Property ObjectTemplate As TemplateInfo
+    Public Property ObjectTemplate As TemplateInfo Implements ITableDefinition.ObjectTemplate
         Get
-            ' Unlike the other members, this is not part of ITableDefinition, so it is reachable
-            ' only through a TableDefinition reference.
             Return m_Template
         End Get
         Set(ByVal value As TemplateInfo)

@@ -66,10 +66,7 @@ Public Class TableDefinition
         End Set
     End Property
 
-    ''' <summary>
-    ''' Not part of ITableDefinition, so it is reachable only through the concrete type.
-    ''' </summary>
-    Public Property ObjectTemplate As TemplateInfo
+    Public Property ObjectTemplate As TemplateInfo Implements ITableDefinition.ObjectTemplate
         Get
             Return m_Template
         End Get

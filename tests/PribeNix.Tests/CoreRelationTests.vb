@@ -124,6 +124,19 @@ Public Class CoreRelationTests
     End Sub
 
     <Fact>
+    Public Sub AppendersWriteEachDatabasesLiterals()
+        Dim values As Object() = {"O'Brien", True, New DateTime(2024, 5, 6, 7, 8, 9), 2.5D, Nothing}
+        Dim write = Function(appender As ISqlValueAppender) String.Join(" ", values.Select(Function(v)
+                                                                                                Dim sb As New Text.StringBuilder
+                                                                                                appender.AppendValue(v, sb)
+                                                                                                Return sb.ToString
+                                                                                            End Function))
+        Assert.Equal("'O''Brien' 1 '2024-05-06T07:08:09.000' 2.5 NULL", write(New SqlValueAppenderSqlServer))
+        Assert.Equal("'O''Brien' true '2024-05-06 07:08:09.000000' 2.5 NULL", write(New SqlValueAppenderPostgreSql))
+        Assert.Equal("'O''Brien' 1 '2024-05-06 07:08:09' 2.5 NULL", write(New SqlValueAppenderSqlite))
+    End Sub
+
+    <Fact>
     Public Sub InsertForAChangeTrackingAdapterMapsItsValue()
         Dim sqlServer As New DatabaseTypesFactorySqlServer
         Dim insert = New SqlBuilderSqlServer(sqlServer).CreateInsertTrack(New ChangeTrackingAdapter(sqlServer, New RelCustomer))
