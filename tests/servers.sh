@@ -37,7 +37,8 @@ if [ "$ISC_PASSWORD" != masterkey ]; then
 fi
 
 # X display for the WinForms program, when there is none
-if [ -z "${DISPLAY:-}" ] && [ ! -e /tmp/.X11-unix/X99 ]; then
+if [ -z "${DISPLAY:-}" ] && ! pidof Xvfb > /dev/null; then
+  rm -f /tmp/.X11-unix/X99 /tmp/.X99-lock
   Xvfb :99 -screen 0 1280x1024x24 > /dev/null 2>&1 &
   for _ in $(seq 20); do [ -e /tmp/.X11-unix/X99 ] && break; sleep 0.5; done
 fi

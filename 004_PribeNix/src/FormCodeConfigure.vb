@@ -360,13 +360,13 @@ Public Class FormCodeConfigure
                     UpdateStatus("Building class: " & table.ObjectName)
                     outFileContent = classBuilder.BuildClass(table, settings, m_Database, dataTypeSettings)
                     outFilePath = Nothing
-                    If settings.Language = Language.CS Then
+                    If settings.Language = Language.CSharp Then
                         ' The file name comes from ObjectName. Two included tables with the same
                         ' ObjectName land on one file, and the second one triggers the overwrite
                         ' prompt.
                         outFilePath = settings.OutputFolder & "\" & table.ObjectName & ".cs"
                     End If
-                    If settings.Language = Language.VB Then
+                    If settings.Language = Language.VisualBasic Then
                         outFilePath = settings.OutputFolder & "\" & table.ObjectName & ".vb"
                     End If
                     ' Check for existing file, and delete it.
@@ -416,37 +416,37 @@ Public Class FormCodeConfigure
         Select Case db
             Case DatabaseType.MySql
                 Select Case language
-                    Case Language.CS
+                    Case Language.CSharp
                         Return "DatabaseTypesFactoryMySql.cs"
-                    Case Language.VB
+                    Case Language.VisualBasic
                         Return "DatabaseTypesFactoryMySql.vb"
                 End Select
             Case DatabaseType.Oracle
                 Select Case language
-                    Case Language.CS
+                    Case Language.CSharp
                         Return "DatabaseTypesFactoryOracle.cs"
-                    Case Language.VB
+                    Case Language.VisualBasic
                         Return "DatabaseTypesFactoryOracle.vb"
                 End Select
             Case DatabaseType.Sqlite
                 Select Case language
-                    Case Language.CS
+                    Case Language.CSharp
                         Return "DatabaseTypesFactorySqlite.cs"
-                    Case Language.VB
+                    Case Language.VisualBasic
                         Return "DatabaseTypesFactorySqlite.vb"
                 End Select
-            Case DatabaseType.SqlServer
+            Case DatabaseType.MSSqlServer
                 Select Case language
-                    Case Language.CS
+                    Case Language.CSharp
                         Return "DatabaseTypesFactorySqlServer.cs"
-                    Case Language.VB
+                    Case Language.VisualBasic
                         Return "DatabaseTypesFactorySqlServer.vb"
                 End Select
             Case DatabaseType.PostgreSql
                 Select Case language
-                    Case Language.CS
+                    Case Language.CSharp
                         Return "DatabaseTypesFactoryPostgreSql.cs"
-                    Case Language.VB
+                    Case Language.VisualBasic
                         Return "DatabaseTypesFactoryPostgreSql.vb"
                 End Select
         End Select
@@ -484,10 +484,10 @@ Public Class FormCodeConfigure
         Dim settings As New BuildSettings
 
         If rbVB.Checked Then
-            settings.Language = Language.VB
+            settings.Language = Language.VisualBasic
         End If
         If rbCS.Checked Then
-            settings.Language = Language.CS
+            settings.Language = Language.CSharp
         End If
         settings.OutputFolder = tbOutputFolder.Text
         settings.IncludeNamespace = cbIncludeNamespace.Checked
@@ -744,7 +744,7 @@ Public Class FormCodeConfigure
             m_Initializing = False
         Else
             CheckEnampleButtons()
-            Me.cmbDefaultProprtyTemplate.SelectedItem = m_Database.ObtainDefaultTemplateProperty(Language.VB)
+            Me.cmbDefaultProprtyTemplate.SelectedItem = m_Database.ObtainDefaultTemplateProperty(Language.VisualBasic)
 
             ' Both branches replace the whole box, so any imports typed earlier are lost when the
             ' language changes.
@@ -766,7 +766,7 @@ Public Class FormCodeConfigure
             m_Initializing = False
         Else
             CheckEnampleButtons()
-            Me.cmbDefaultProprtyTemplate.SelectedItem = m_Database.ObtainDefaultTemplateProperty(Language.CS)
+            Me.cmbDefaultProprtyTemplate.SelectedItem = m_Database.ObtainDefaultTemplateProperty(Language.CSharp)
             ' Both branches replace the whole box, so any imports typed earlier are lost when the
             ' language changes.
             If tbLibImports.TextLength = 0 Then

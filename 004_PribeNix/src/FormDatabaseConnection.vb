@@ -10,7 +10,9 @@ Public Class FormDatabaseConnection
         ' Both lists must be loaded before the combo boxes are bound below.
         ObtainSchemAdapters()
         ObtainConnections()
-        cmbDatabaseType.DataSource = m_schemas
+        ' An array binds by its element type, ISchemaFactory; Mono reads a list's display property
+        ' from its first item's class, which fails on the other providers' classes.
+        cmbDatabaseType.DataSource = m_schemas.ToArray()
         cmbDatabaseType.DisplayMember = "SupportedDatabaseTypeName"
         cmbConnections.DataSource = m_Connections
     End Sub
@@ -24,8 +26,9 @@ Public Class FormDatabaseConnection
 
     Private Sub ObtainSchemAdapters()
         ' Providers are searched in the DataProviders folder under the program's base directory. A
-        ' missing folder makes Directory.GetFileSystemEntries throw.
-        Dim adapters As Collections.ObjectModel.Collection(Of IAdapterItem) = SchemaAdapterServices.FindProviders(AppDomain.CurrentDomain.BaseDirectory & "DataProviders\",
+        ' missing folder makes Directory.GetFileSystemEntries throw. The path is joined without a backslash:
+        ' Mono finds a driver's own .config (SQLite's native library map) only beside a real path.
+        Dim adapters As Collections.ObjectModel.Collection(Of IAdapterItem) = SchemaAdapterServices.FindProviders(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DataProviders"),
                                                                                                                   "ISchemaFactory")
         m_schemas = SchemaAdapterFactory.ObtainSchemaFactories(adapters)
     End Sub

@@ -30,6 +30,8 @@ Public Class FormDatabaseTypeMapping
         ' The caller reads SaveChanges after the form hides to decide whether to keep the grid
         ' edits.
         m_SaveChanges = True
+        ' Mono ends a modal dialog only when its DialogResult is set, not when it hides.
+        DialogResult = Windows.Forms.DialogResult.OK
         Hide()
     End Sub
 End Class

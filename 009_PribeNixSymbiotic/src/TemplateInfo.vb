@@ -10,4 +10,11 @@ Public Class TemplateInfo
     Public Property FileName As String
     Public Property TemplateType As TemplateType
 
+    ''' <summary>
+    ''' The default property template combo shows this.
+    ''' </summary>
+    Public Overrides Function ToString() As String
+        Return Name
+    End Function
+
 End Class

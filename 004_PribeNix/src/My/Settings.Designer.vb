@@ -346,7 +346,7 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("byte[]")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Byte()")>  _
         Public Property Binary_vb() As String
             Get
                 Return CType(Me("Binary_vb"),String)

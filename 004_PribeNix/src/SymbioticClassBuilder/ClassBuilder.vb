@@ -252,7 +252,7 @@ Namespace SymbioticClassBuilder
               Return String.Empty
           End Select
 
-        Case RelationshipType.List
+        Case RelationshipType.RelationTable
           Select Case language
             Case language.CSharp
               Return "[DatabaseRelationTable(""" & column.RelationTable & """)]"

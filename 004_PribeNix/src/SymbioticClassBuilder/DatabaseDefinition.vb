@@ -457,7 +457,7 @@ Public Class DatabaseDefinition
         cd.PropertyType = ConvertDatabaseTypeToDotNetType(cd.DataType, settings.Language, maps)
         'System.Nullable(Of Short)
         If settings.MakeNullableColumnsNullableTypes AndAlso cd.IsNullable AndAlso cd.PropertyType.ToLower <> "string" Then
-            If settings.Language = Symbiotic.Language.CS Then
+            If settings.Language = Symbiotic.Language.CSharp Then
                 cd.PropertyType += "?"
             Else
                 cd.PropertyType = "Nullable(Of " + cd.PropertyType + ")"
@@ -474,7 +474,7 @@ Public Class DatabaseDefinition
         For index = 0 To mappings.Count - 1
             Dim map As DataTypeMapSetting = mappings(index)
             Dim qry As String = datatype.ToString.ToLower()
-            If language = Symbiotic.Language.CS Then
+            If language = Symbiotic.Language.CSharp Then
                 qry += "_cs"
             Else
                 qry += "_vb"
@@ -495,9 +495,9 @@ Public Class DatabaseDefinition
             Dim template As TemplateInfo = m_Templates(index)
             If template.TemplateType = TemplateType.Class Then
                 Select Case language
-                    Case Symbiotic.Language.CS
+                    Case Symbiotic.Language.CSharp
                         If template.Name.ToLower.StartsWith("default c#") Then Return template
-                    Case Symbiotic.Language.VB
+                    Case Symbiotic.Language.VisualBasic
                         If template.Name.ToLower.StartsWith("default vb") Then Return template
                 End Select
             End If
@@ -513,9 +513,9 @@ Public Class DatabaseDefinition
             Dim template As TemplateInfo = m_Templates(index)
             If template.TemplateType = TemplateType.Column Then
                 Select Case language
-                    Case Symbiotic.Language.CS
+                    Case Symbiotic.Language.CSharp
                         If template.Name.ToLower.StartsWith("default c#") Then Return template
-                    Case Symbiotic.Language.VB
+                    Case Symbiotic.Language.VisualBasic
                         If template.Name.ToLower.StartsWith("default vb") Then Return template
                 End Select
             End If
@@ -543,9 +543,9 @@ Public Class DatabaseDefinition
             End Select
 
             Select Case language
-                Case Symbiotic.Language.CS
+                Case Symbiotic.Language.CSharp
                     If template.Name.ToLower.StartsWith("default c#") Then Return template
-                Case Symbiotic.Language.VB
+                Case Symbiotic.Language.VisualBasic
                     If template.Name.ToLower.StartsWith("default vb") Then Return template
             End Select
         Next
