@@ -17,7 +17,7 @@ Public Class CoreDeprecationTests
 
     <Fact>
     Public Sub ReadErrorIsRecordedWhenThereIsNoDeprecatedTable()
-        Execute("drop table if exists Deprecated")
+        ExecuteOn(New RecordingPostgreSqlFactory, "drop table if exists Deprecated")
         Dim factory = CreateFactory()
         Call New SqlBuilderPostgresSql(factory).CreateInsert(GetType(CoreLegacy))
         Assert.IsType(Of DatabaseReadException)(factory.CreateDeprecationManager().ObtainErrors().Single())
@@ -25,7 +25,7 @@ Public Class CoreDeprecationTests
 
     <Fact>
     Public Sub DeprecatedRowsTraceOrThrow()
-        Execute("drop table if exists Deprecated",
+        ExecuteOn(New RecordingPostgreSqlFactory, "drop table if exists Deprecated",
                 "create table Deprecated (DeprecationId integer primary key, RelatedEntity varchar(40), TopicName varchar(40), TableName varchar(40), ColumnName varchar(40), ThrowException boolean, Version numeric(6,2), Notes varchar(40))",
                 "insert into Deprecated values (1, null, 'core', 'core_legacy', 'old_name', false, 1, null), (2, null, 'core', 'core_gone', '*', true, 1, null), (3, null, 'other', 'core_legacy', '*', true, 1, null)")
         Dim factory = CreateFactory()

@@ -1,4 +1,3 @@
-Imports System.Data.Common
 Imports PribeNix.Symbiotic
 Imports PribeNix.Symbiotic.DataProviderPostgreSql
 
@@ -56,23 +55,10 @@ Public Class RecordingPostgreSqlFactory
     End Sub
 End Class
 
-Public Module PostgreSqlDatabase
-    Public Sub Execute(ParamArray statements As String())
-        Using connection As DbConnection = New RecordingPostgreSqlFactory().CreateConnection()
-            For Each statement In statements
-                Using command = connection.CreateCommand()
-                    command.CommandText = statement
-                    command.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
-    End Sub
-End Module
-
 Public Class CoreLoadingTests
 
     Shared Sub New()
-        Execute("drop table if exists core_item",
+        ExecuteOn(New RecordingPostgreSqlFactory, "drop table if exists core_item",
                 "create table core_item (item_id integer primary key, item_name varchar(40), credit_limit numeric(10,2), active smallint, level integer, visits integer, score numeric(6,2))",
                 "insert into core_item values (1, 'Ann', 12.50, 1, 2, 7, 1.25), (2, 'Bob', null, 0, 1, 3, 2)")
     End Sub

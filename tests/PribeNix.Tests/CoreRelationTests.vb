@@ -65,7 +65,7 @@ End Class
 Public Class CoreRelationTests
 
     Shared Sub New()
-        Execute("drop table if exists rel_customer_tag, rel_tag, rel_profile, rel_order, rel_customer",
+        ExecuteOn(New RecordingPostgreSqlFactory, "drop table if exists rel_customer_tag, rel_tag, rel_profile, rel_order, rel_customer",
                 "create table rel_customer (customer_id integer primary key, name varchar(20))",
                 "create table rel_order (order_id integer primary key, customer_id bigint, total numeric(8,2))",
                 "create table rel_profile (profile_id integer primary key, customer_id integer, nickname varchar(20))",
