@@ -13,7 +13,7 @@ Public NotInheritable Class DataReaderHelper
     Public Shared Function DataReaderToRelationResult(factory As IDatabaseTypesFactory, reader As SequencedDataReaderResult, childColumns As IList(Of DatabaseColumn), parentColumn As DatabaseColumn, childType As Type) As RelationResult
         Dim result As New RelationResult
         result.ChildItem = Activator.CreateInstance(childType)
-        ObjectLoader.LoadItem(reader.DataReader, result.ChildItem, childColumns)
+        ObjectLoader.LoadItem(reader.DataReader, result.ChildItem, ObjectLoader.ObtainFieldProperties(reader.DataReader, childType, childColumns))
         result.ParentId = reader.DataReader(RelationSqlBuilderSqlServer.ParentKeyAlias)
         Return result
     End Function

@@ -45,13 +45,13 @@ Public Class ObjectLoader
             Next
             CheckSqlTracer(factory, command, query.Label)
             Using reader As DbDataReader = CommandExecuteHelper.CommandExecuteReader(factory, CommandExecutionType.CommandRead, command, query.Label)
-                Dim columns As IList(Of DatabaseColumn) = Nothing
+                Dim properties As PropertyInfo() = Nothing
                 While reader.Read()
                     Dim item As Object = Activator.CreateInstance(itemType)
-                    If columns Is Nothing Then
-                        columns = factory.CreateObjectDatabaseMapper().ObtainColumns(item)
+                    If properties Is Nothing Then
+                        properties = ObtainFieldProperties(reader, itemType, factory.CreateObjectDatabaseMapper().ObtainColumns(item))
                     End If
-                    LoadItem(reader, item, columns)
+                    LoadItem(reader, item, properties)
                     items.Add(item)
                 End While
             End Using
@@ -86,10 +86,9 @@ Public Class ObjectLoader
     ''' <summary>
     ''' Sets the item's properties from the current row. DBNull leaves a property at its default.
     ''' </summary>
-    Friend Shared Sub LoadItem(reader As DbDataReader, item As Object, columns As IList(Of DatabaseColumn))
+    Friend Shared Sub LoadItem(reader As DbDataReader, item As Object, properties As PropertyInfo())
         For i As Integer = 0 To reader.FieldCount - 1
-            Dim fieldName As String = reader.GetName(i)
-            Dim prop As PropertyInfo = FindProperty(item.GetType(), columns, fieldName)
+            Dim prop As PropertyInfo = properties(i)
             Dim value As Object = reader.GetValue(i)
             If prop Is Nothing OrElse Not prop.CanWrite OrElse TypeOf value Is DBNull Then
                 Continue For
@@ -97,10 +96,21 @@ Public Class ObjectLoader
             Try
                 prop.SetValue(item, ConvertValue(value, prop.PropertyType), Nothing)
             Catch ex As Exception
-                Throw New ColumnLoadException("Unable to load column: " & fieldName & " into property: " & prop.Name & " of type: " & item.GetType().FullName, ex)
+                Throw New ColumnLoadException("Unable to load column: " & reader.GetName(i) & " into property: " & prop.Name & " of type: " & item.GetType().FullName, ex)
             End Try
         Next
     End Sub
+
+    ''' <summary>
+    ''' The property each reader field goes to, by field index; Nothing where no property takes it.
+    ''' </summary>
+    Friend Shared Function ObtainFieldProperties(reader As DbDataReader, itemType As Type, columns As IList(Of DatabaseColumn)) As PropertyInfo()
+        Dim properties(reader.FieldCount - 1) As PropertyInfo
+        For i As Integer = 0 To reader.FieldCount - 1
+            properties(i) = FindProperty(itemType, columns, reader.GetName(i))
+        Next
+        Return properties
+    End Function
 
     Private Shared Function FindProperty(itemType As Type, columns As IList(Of DatabaseColumn), fieldName As String) As PropertyInfo
         For Each column As DatabaseColumn In columns
