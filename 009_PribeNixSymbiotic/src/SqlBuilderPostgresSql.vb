@@ -129,7 +129,7 @@ Public Class SqlBuilderPostgresSql
 		'Extract the sql representing the columns
 
 		Dim colSql As String
-		colSql = CreateColumnNamesSql(cols, True)
+		colSql = CreateColumnNamesSql(cols, False)
 
 
 		' Obtain valid sql for the parameters for each column

@@ -26,6 +26,15 @@ Public Class RelTag
     Public Property Label As String
 End Class
 
+<DatabaseTable("rel_note")>
+Public Class RelNote
+    Implements IChangeTrackingSupport
+    <DatabaseColumn("note_id", IsPrimaryKey:=True, IsIdentityColumn:=True)>
+    Public Property Id As Integer
+    <DatabaseColumn("body")>
+    Public Property Body As String
+End Class
+
 <DatabaseTable("rel_customer")>
 Public Class RelCustomer
     Implements IPerformanceTracking, IChangeTrackingSupport
@@ -65,7 +74,8 @@ End Class
 Public Class CoreRelationTests
 
     Shared Sub New()
-        ExecuteOn(New RecordingPostgreSqlFactory, "drop table if exists rel_customer_tag, rel_tag, rel_profile, rel_order, rel_customer",
+        ExecuteOn(New RecordingPostgreSqlFactory, "drop table if exists rel_customer_tag, rel_tag, rel_profile, rel_order, rel_customer, rel_note",
+                "create table rel_note (note_id serial primary key, body varchar(20))",
                 "create table rel_customer (customer_id integer primary key, name varchar(20))",
                 "create table rel_order (order_id integer primary key, customer_id bigint, total numeric(8,2))",
                 "create table rel_profile (profile_id integer primary key, customer_id integer, nickname varchar(20))",
@@ -73,7 +83,7 @@ Public Class CoreRelationTests
                 "create table rel_customer_tag (customer_id integer, tag_id integer)",
                 "insert into rel_customer values (1, 'Ann'), (2, 'Bob'), (3, 'Cy')",
                 "insert into rel_order values (10, 1, 5), (11, 1, 6), (12, 2, 7)",
-                "insert into rel_profile values (20, 2, 'bobby')",
+                "insert into rel_profile values (20, 2, 'bobby'), (21, 1, 'annie')",
                 "insert into rel_tag values (30, 'new'), (31, 'vip')",
                 "insert into rel_customer_tag values (1, 30), (1, 31), (3, 31)")
     End Sub
@@ -92,18 +102,19 @@ Public Class CoreRelationTests
         Assert.Equal(7D, customers(1).Orders.Single().Total)
         Assert.Empty(customers(2).Orders)
         Assert.Equal("bobby", customers(1).Profile.Nickname)
-        Assert.Null(customers(0).Profile)
+        Assert.Equal("annie", customers(0).Profile.Nickname)
+        Assert.Null(customers(2).Profile)
         Assert.Equal({"new", "vip"}, customers(0).Tags.Select(Function(t) t.Label).OrderBy(Function(l) l))
         Assert.Equal("vip", customers(2).Tags.Single().Label)
         Assert.Null(customers(1).Tags)
         Assert.Null(customers(0).DeferredOrders)
-        Assert.Equal(3, factory.Traced.Where(Function(t) t.StartsWith("ProcessRelationSql")).Count())
+        Assert.Equal(5, factory.Traced.Where(Function(t) t.StartsWith("ProcessRelationSql")).Count())
     End Sub
 
     <Fact>
     Public Sub EachAttachedChildGetsAStoppedPerformanceItem()
         Dim customers = LoadCustomers(Of RelCustomer)(New RecordingPostgreSqlFactory)
-        Assert.Equal(4, customers(0).PerformanceItems.Count)
+        Assert.Equal(5, customers(0).PerformanceItems.Count)
         Assert.Equal(2, customers(1).PerformanceItems.Count)
         Assert.All(customers.SelectMany(Function(c) c.PerformanceItems), Sub(p) Assert.NotEqual(Date.MinValue, p.TimeEnd))
     End Sub
@@ -147,6 +158,19 @@ Public Class CoreRelationTests
         Assert.Contains(":xId", oracleInsert)
         Assert.DoesNotContain("nextval", oracleInsert)
         Assert.Contains("nextval", New SqlBuilderOracle(oracle).CreateInsert(GetType(RelCustomer)))
+
+        Dim postgreSql As New RecordingPostgreSqlFactory
+        Dim connection = postgreSql.CreateConnection()
+        Dim command = postgreSql.CreateCommand(connection)
+        command.CommandText = postgreSql.CreatedSqlBuilder().CreateInsertTrack(New ChangeTrackingAdapter(postgreSql, New RelNote))
+        Dim body = postgreSql.CreateParameter(command, "Body", DbType.String)
+        body.Value = "tracked"
+        command.Parameters.Add(body)
+        Dim id = command.ExecuteScalar()
+        connection.Close()
+        Dim query = postgreSql.CreateSqlQuery("select * from rel_note where note_id = @id", "note")
+        query.CreateAndAddParameter(postgreSql, DbType.Int32, "id", id)
+        Assert.Equal("tracked", postgreSql.CreateObjectLoader().ObtainItems(Of RelNote)(postgreSql, query).Single().Body)
     End Sub
 
     <Fact>
