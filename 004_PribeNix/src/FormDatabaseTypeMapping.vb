@@ -22,7 +22,7 @@ Public Class FormDatabaseTypeMapping
 
     Public Sub SetDatasource(data As IList(Of DataTypeMapSetting))
         ' Only this method binds the grid. The DataSource property setter only stores the list.
-        dgvDataTypeMappings.DataSource = data
+        dgvDataTypeMappings.DataSource = New System.ComponentModel.BindingList(Of DataTypeMapSetting)(data)
         m_DataSource = data
     End Sub
 

@@ -36,11 +36,12 @@ Public Class ProgramProfile
                   "create table program_order (order_id integer primary key, customer_id integer, amount float)")
         ExecuteOn(TypesFactory("MySql", TestSettings.MySql),
                   "create table program_customer (customer_id int auto_increment primary key, full_name varchar(50) not null)",
-                  "create table program_order (order_id int auto_increment primary key, customer_id int, receipt blob, constraint fk_program_order_customer foreign key (customer_id) references program_customer (customer_id))")
+                  "create table program_order (order_id int auto_increment primary key, customer_id int, receipt blob, constraint fk_program_order_customer foreign key (customer_id) references program_customer (customer_id))",
+                  "create table rel_program_link (customer_id int references program_customer (customer_id), order_id int references program_order (order_id))")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ExecuteOn(TypesFactory("MySql", TestSettings.MySql), "drop table if exists program_order", "drop table if exists program_customer")
+        ExecuteOn(TypesFactory("MySql", TestSettings.MySql), "drop table if exists rel_program_link", "drop table if exists program_order", "drop table if exists program_customer")
         If Directory.Exists(Home) Then Directory.Delete(Home, True)
     End Sub
 
@@ -151,8 +152,8 @@ Public Class ProgramTests
         Assert.Equal("Imports PribeNix.Symbiotic" & Environment.NewLine, Find(Of TextBox)(form, "tbLibImports").Text)
         Assert.Equal("Default VB Column", CType(Find(Of ComboBox)(form, "cmbDefaultProprtyTemplate").SelectedItem, TemplateInfo).Name)
         Assert.Equal("Default VB Class", customer.ObjectTemplate.Name)
-        Assert.Equal({"Default VB Column", "Default VB Column", "Default VB Relation One To One"}, customer.Columns.Select(Function(c) c.Template.Name))
-        Assert.Equal({"integer", "string", "object"}, customer.Columns.Select(Function(c) c.PropertyType))
+        Assert.Equal({"Default VB Column", "Default VB Column", "Default VB Relation One To Many", "Default VB Relation One To One"}, customer.Columns.Select(Function(c) c.Template.Name).OrderBy(Function(n) n))
+        Assert.Equal({"integer", "string", "object", "object"}, customer.Columns.Select(Function(c) c.PropertyType))
         Assert.All(Find(Of DataGridView)(form, "dgTablesViews").Rows.Cast(Of DataGridViewRow), Sub(r) Assert.True(Bound(Of ITableDefinition)(r).Include))
         Assert.All(customer.Columns, Sub(c) Assert.False(c.Include))
         Close(form)
@@ -183,7 +184,10 @@ Public Class ProgramTests
         WhenShown("FormDatabaseTypeMapping", Sub(dialog)
                                                  Dim grid = Find(Of DataGridView)(dialog, "dgvDataTypeMappings")
                                                  rows = grid.Rows.Count
-                                                 grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) Bound(Of DataTypeMapSetting)(r).DatabaseType = "Guid_vb").Cells("DotNetType").Value = "System.Guid"
+                                                 grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) Bound(Of DataTypeMapSetting)(r).DatabaseType = "Guid_vb").Cells("DotNetType")
+                                                 grid.BeginEdit(True)
+                                                 grid.EditingControl.Text = "System.Guid"
+                                                 grid.EndEdit()
                                                  ToolButton(dialog, "tsbSaveChanges").PerformClick()
                                              End Sub)
         ToolButton(form, "tsbDataTypeMapping").PerformClick()
@@ -256,12 +260,14 @@ Public Class ProgramTests
         Dim form As New FormCodeConfigure()
         database.Initialize(schema, schema.ObtainDatabaseTypesFactory(), m_Profile.Config & "\", TestSettings.MySql, form)
         Dim prefix = If(language = Language.CSharp, "Default C#", "Default VB")
-        Dim table = database.TablesAndViews.Single(Function(t) t.Name = "program_order")
+        Dim table = database.TablesAndViews.Single(Function(t) t.Name = "program_customer")
+        Assert.Equal({"OneToMany", "OneToOne"}, table.Columns.Where(Function(c) c.RelationTable IsNot Nothing).Select(Function(c) c.RelationshipType.ToString()).OrderBy(Function(r) r))
         table.ImplementsTemplates.Add(database.InterfaceTemplates.Single(Function(t) t.Name = prefix & " ICloneable"))
         Dim settings As New BuildSettings With {
             .Language = language, .IncludeNamespace = True, .NamespaceName = "Acme.Data", .MakeClassesPartial = True,
             .MakeClassesSerializable = True, .AddDebuggerDisplayAttributes = True, .MakeNullableColumnsNullableTypes = True,
             .LibraryImports = If(language = Language.CSharp, "using PribeNix.Symbiotic;", "Imports PribeNix.Symbiotic") & Environment.NewLine}
+        database.SetProperties(settings)
 
         Dim code = New ClassBuilder().BuildClass(table, settings, database, FormCodeConfigure.ObtainDataTypeMappings())
         form.Dispose()
