@@ -19,11 +19,12 @@ wait_port 5432
 [ "$(pg -c "SELECT 1 FROM pg_roles WHERE rolname = 'pribenix'")" = 1 ] || pg -c "CREATE ROLE pribenix LOGIN PASSWORD 'pribenix'"
 [ "$(pg -c "SELECT 1 FROM pg_database WHERE datname = 'pribenix'")" = 1 ] || pg -c "CREATE DATABASE pribenix OWNER pribenix"
 
-# MariaDB: user and database pribenix, password pribenix
+# MariaDB: user and database pribenix, password pribenix, and a second database pribenixDatabase for the same user
 pidof mariadbd > /dev/null || /etc/init.d/mariadb start
 wait_port 3306
-mysql -e "CREATE DATABASE IF NOT EXISTS pribenix; CREATE USER IF NOT EXISTS 'pribenix'@'localhost' IDENTIFIED BY 'pribenix';
-  GRANT ALL ON pribenix.* TO 'pribenix'@'localhost'"
+mysql -e "CREATE DATABASE IF NOT EXISTS pribenix; CREATE DATABASE IF NOT EXISTS pribenixDatabase;
+  CREATE USER IF NOT EXISTS 'pribenix'@'localhost' IDENTIFIED BY 'pribenix';
+  GRANT ALL ON pribenix.* TO 'pribenix'@'localhost'; GRANT ALL ON pribenixDatabase.* TO 'pribenix'@'localhost'"
 
 # Firebird 3: database /var/lib/firebird/3.0/data/pribenix.fdb, user SYSDBA, password masterkey
 pidof fbguard > /dev/null || /etc/init.d/firebird3.0 start

@@ -46,8 +46,8 @@ Public Class SchemaFactoryOracle
             ' One column query per table, so the tables can be loaded in parallel. Keep this
             ' SQL in step with the copy in ObtainColumns.
             Dim columnSqlQuery As SqlQuerySimple = m_DBTypesFactory.CreateSqlQuery("SELECT v.TABLE_NAME, v.COLUMN_NAME name,decode( v.data_precision,null, -1,v.data_precision) data_precision,decode(v.data_scale,null,-1,v.data_scale) data_scale, v.data_type user_type_id, v.column_id ," & _
-"Decode((Select DISTINCT cons.constraint_type FROM all_constraints cons, all_cons_columns cols WHERE cols.table_name = v.table_name And cols.column_name = v.column_name AND cons.constraint_type = :p AND cons.constraint_name = cols.constraint_name AND cons.owner = cols.owner and cols.position=1 and cons.owner <> :own ) ,:p,1,0) as Is_Primary_Key " & _
-"FROM SYS.ALL_tab_COLUMNS v WHERE v.TABLE_NAME = :tablenm ", "SchemaFactoryOracle.ObtainColumns")
+"Decode((Select DISTINCT cons.constraint_type FROM all_constraints cons, all_cons_columns cols WHERE cols.table_name = v.table_name And cols.column_name = v.column_name AND cons.constraint_type = :p AND cons.constraint_name = cols.constraint_name AND cons.owner = cols.owner and cols.position=1 and cons.owner <> :own and cols.owner = v.owner ) ,:p,1,0) as Is_Primary_Key " & _
+"FROM SYS.ALL_tab_COLUMNS v WHERE v.TABLE_NAME = :tablenm AND v.OWNER = USER ", "SchemaFactoryOracle.ObtainColumns")
             columnSqlQuery.ShouldPerformValidation = False
             ' 'P' is Oracle's primary-key constraint type. The DECODE maps it to 1 and
             ' anything else, including no match, to 0. Only position 1 of a key counts, so in
@@ -94,8 +94,8 @@ Public Class SchemaFactoryOracle
         ' Load Columns and their properties
         Dim sqlQueryColumn As SqlQuerySimple = _
       m_DBTypesFactory.CreateSqlQuery("SELECT v.TABLE_NAME, v.COLUMN_NAME name,decode( v.data_precision,null, -1,v.data_precision) data_precision,decode(v.data_scale,null,-1,v.data_scale) data_scale, v.data_type user_type_id, v.column_id ," & _
-"Decode((Select DISTINCT cons.constraint_type FROM all_constraints cons, all_cons_columns cols WHERE cols.table_name = v.table_name And cols.column_name = v.column_name AND cons.constraint_type = :p AND cons.constraint_name = cols.constraint_name AND cons.owner = cols.owner and cols.position=1 and cons.owner <> :own ) ,:p,1,0) as Is_Primary_Key " & _
-"FROM SYS.ALL_tab_COLUMNS v WHERE v.TABLE_NAME = :tablenm ", "SchemaFactoryOracle.ObtainColumns")
+"Decode((Select DISTINCT cons.constraint_type FROM all_constraints cons, all_cons_columns cols WHERE cols.table_name = v.table_name And cols.column_name = v.column_name AND cons.constraint_type = :p AND cons.constraint_name = cols.constraint_name AND cons.owner = cols.owner and cols.position=1 and cons.owner <> :own and cols.owner = v.owner ) ,:p,1,0) as Is_Primary_Key " & _
+"FROM SYS.ALL_tab_COLUMNS v WHERE v.TABLE_NAME = :tablenm AND v.OWNER = USER ", "SchemaFactoryOracle.ObtainColumns")
         sqlQueryColumn.ShouldPerformValidation = False
         sqlQueryColumn.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "p", "P")
         sqlQueryColumn.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "tablenm", table.Name)

@@ -161,7 +161,7 @@ Public Class ColumnDefinition
                 Case 41 ' sql time
                     m_DataType = DbType.Time
                 Case 189 ' TimeStamp - used internally by DBase but maps to rowversion when read.
-                    m_DataType = DbType.Byte
+                    m_DataType = DbType.Binary
                 Case 48 'sql tinyint
                     m_DataType = DbType.Byte
                 Case 36 'sql uniqueidentifier
@@ -169,10 +169,9 @@ Public Class ColumnDefinition
                 Case 165 'sql varbinary and BLOB (in access) Note that Access uses OLE data to store binary data, and this data
                     ' can be handled as a pointer to a specified file name with contents
                     ' (typically an image file) or as direct text data (such as a graphics bit-map
-                    ' in text hex format, an XML chunk, or a url to an image file) therefore we can
-                    ' treat this as a string and allow the application to convert the string into
-                    ' [something] as desired.
-                    m_DataType = DbType.Byte
+                    ' in text hex format, an XML chunk, or a url to an image file), so it is read as
+                    ' a byte array and the application converts it into [something] as desired.
+                    m_DataType = DbType.Binary
                 Case 167 'sqlvarchar
                     m_DataType = DbType.String
                 Case 241 'SQLXml

@@ -104,7 +104,7 @@ Public Class FormCodeConfigure
 
     Public Sub InitializeTablesDatasource()
         ' The flag inside AddPropertyTemplateColumn means the column is added to dgColumns only
-        ' once, however many times a schema is loaded.
+        ' once, however many times a schema is loaded; its list is the loaded database's.
         AddPropertyTemplateColumn()
 
         m_Tables = New SortedBindingList(Of ITableDefinition)
@@ -118,7 +118,7 @@ Public Class FormCodeConfigure
         dgTablesViews.Columns("Id").ReadOnly = True
         dgTablesViews.Columns("Id").Visible = False
         ' "Class Template" is the combo column from AddObjectTemplateColumn, not a bound property.
-        ' It shows the template list from the database held when it was first added.
+        ' It shows the template list of the database just loaded.
         dgTablesViews.Columns("Class Template").DisplayIndex = 4
         dgTablesViews.Columns("Name").ReadOnly = True
         dgTablesViews.Columns("Include").Width = 50
@@ -137,7 +137,6 @@ Public Class FormCodeConfigure
             Dim combo As New DataGridViewComboBoxColumn()
             combo.Name = "Class Template"
             combo.DisplayMember = "Name"
-            combo.DataSource = m_Database.ClassTemplates
             combo.Width = 150
             dgTablesViews.Columns.Add(combo)
 
@@ -147,6 +146,8 @@ Public Class FormCodeConfigure
             m_ObjectTemplateColumnAdded = True
 
         End If
+        ' Each load lists the new database's templates, so cells and picks use its objects.
+        CType(dgTablesViews.Columns("Class Template"), DataGridViewComboBoxColumn).DataSource = m_Database.ClassTemplates
     End Sub
 
     ''' <summary>
@@ -196,13 +197,20 @@ Public Class FormCodeConfigure
             Dim combo As New DataGridViewComboBoxColumn()
             combo.Name = "Property Template"
             combo.DisplayMember = "Name"
-            combo.DataSource = m_Database.TemplatesProperties
             combo.Width = 150
             dgColumns.Columns.Add(combo)
             m_AddPropertyTemplateColumnAdded = True
         End If
+        CType(dgColumns.Columns("Property Template"), DataGridViewComboBoxColumn).DataSource = m_Database.TemplatesProperties
     End Sub
 
+
+    ''' <summary>
+    ''' Sorting resets the bound rows, so the unbound template cells are read again from the model.
+    ''' </summary>
+    Private Sub Grids_Sorted(sender As Object, e As EventArgs) Handles dgTablesViews.Sorted, dgColumns.Sorted
+        UpdateGridCombos()
+    End Sub
 
     Private Sub dgColumns_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgColumns.DataError
         ' Prevent the exception from being displayed.
@@ -535,6 +543,7 @@ Public Class FormCodeConfigure
         ' This flag stops the language radio handlers and m_Tables_ListChanged from reacting while
         ' a database loads. Without it, unchecking the radios below would run their handlers.
         m_Initializing = True
+        Dim previousDatabase As DatabaseDefinition = m_Database
         Dim connectionForm As New FormDatabaseConnection()
         connectionForm.ShowDialog()
         ' Only OK replaces the database. Any result other than OK or Cancel keeps the previously
@@ -561,7 +570,7 @@ Public Class FormCodeConfigure
                     Dim factory As IDatabaseTypesFactory = connectionForm.SelectedSchema.ObtainDatabaseTypesFactory()
                     factory.ConnectionString = m_Database.ConnectionString
                     ' If creating the connection fails, the Catch below reports it and
-                    ' LoadDatabaseSchema is skipped, so the previous grids stay bound.
+                    ' LoadDatabaseSchema is skipped, so the previous grids and database stay.
                     Dim conn As IDbConnection = factory.CreateConnection
                     conn.Close()
 
@@ -571,6 +580,9 @@ Public Class FormCodeConfigure
                                           m_Database.ConnectionString)
                 End If
             Catch ex As Exception
+                ' The grids still show the previous database, so it stays the one in use.
+                Me.SetDatabase(previousDatabase)
+                Me.tbConnection.Text = If(previousDatabase Is Nothing, String.Empty, previousDatabase.ConnectionString)
                 MessageBox.Show(ex.ToString(), "Connection failed")
             Finally
                 Me.Cursor = Cursors.Default

@@ -32,12 +32,12 @@ Public Class PropertyComparer(Of T)
     End Function
 
     Private Function CompareAscending(xValue As Object, yValue As Object) As Integer
-        ' Nothing on either side counts as equal to anything, so Nothing values do not gather at
-        ' one end.
+        ' Nothing sorts before any value and equals only Nothing, so Nothing values gather at the
+        ' start.
         If xValue Is Nothing Then
-            Return 0
+            Return If(yValue Is Nothing, 0, -1)
         ElseIf yValue Is Nothing Then
-            Return 0
+            Return 1
         End If
 
         Dim result As Integer

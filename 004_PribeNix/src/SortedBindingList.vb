@@ -51,8 +51,8 @@ Public Class SortedBindingList(Of T)
             m_bIsSorted = False
         End If
 
-        ' This is raised in both branches. Index -1 refers to no single item.
-        OnListChanged(New ListChangedEventArgs(ListChangedType.ItemChanged, -1))
+        ' This is raised in both branches. A reset tells bound views to read the whole list again.
+        OnListChanged(New ListChangedEventArgs(ListChangedType.Reset, -1))
     End Sub
 
     Protected Overrides ReadOnly Property SortPropertyCore() As PropertyDescriptor

@@ -76,6 +76,7 @@ from
 syscat.tables tab
 inner join Sysibm.syscolumns cols
     on cols.tbname=tab.tabname
+    and cols.tbcreator=tab.tabschema
 left outer join syscat.tabconst const 
     on const.tabschema = tab.tabschema 
     and const.tabname = tab.tabname and const.type = 'P'  

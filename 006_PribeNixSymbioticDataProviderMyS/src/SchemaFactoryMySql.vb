@@ -32,14 +32,14 @@ Public Class SchemaFactoryMySql
 
     ''' <summary>
     ''' Finds the first part of the connection string whose key starts with "database" and returns
-    ''' its value in lower case. If there is no such part, it returns "%".
+    ''' its value as written. If there is no such part, it returns "%", which the queries' LIKE
+    ''' matches to every schema.
     ''' </summary>
     Private Function ObtainDatabaseNameFromConnectionString() As String
         For Each part As String In m_DBTypesFactory.ConnectionString.Split(";"c)
             If part.ToLower.Trim.StartsWith("database") Then
-                ' For example, "Server=h; Database=Shop ;" gives "shop". The whole part is
-                ' lower-cased before the key and "=" are removed.
-                Return part.ToLower.Trim.Replace("database", String.Empty).Replace("=", String.Empty).Trim
+                ' For example, "Server=h; Database=Shop ;" gives "Shop": the text after the "=".
+                Return part.Substring(part.IndexOf("="c) + 1).Trim
             End If
         Next
         Return "%"
@@ -49,7 +49,7 @@ Public Class SchemaFactoryMySql
         Dim dbName = ObtainDatabaseNameFromConnectionString()
         ' The system schema names are passed as parameters and excluded. The rows are also limited
         ' to the schema named in the connection string.
-        Dim sql = m_DBTypesFactory.CreateSqlQuery("select TABLE_NAME name from information_schema.tables t where t.table_schema not in (@mysql,@information_schema, @performance_schema,@sys) and t.table_schema =@databaseName", "SchemaFactoryMySql.ObtainTables")
+        Dim sql = m_DBTypesFactory.CreateSqlQuery("select TABLE_NAME name from information_schema.tables t where t.table_schema not in (@mysql,@information_schema, @performance_schema,@sys) and t.table_schema like @databaseName", "SchemaFactoryMySql.ObtainTables")
         sql.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "mysql", "mysql")
         sql.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "information_schema", "information_schema")
         sql.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "performance_schema", "performance_schema")
@@ -62,7 +62,7 @@ Public Class SchemaFactoryMySql
         ' instead of one round trip per table.
         For i = 0 To tables.Count - 1
             Dim table = tables(i)
-            Dim columnQuery = m_DBTypesFactory.CreateSqlQuery("SELECT column_name name, ordinal_position Column_Id, column_key, data_type, extra FROM INFORMATION_SCHEMA.COLUMNS c where table_name = @table and c.table_schema =@databaseName", "SchemaFactoryMySql.ObtainColumns")
+            Dim columnQuery = m_DBTypesFactory.CreateSqlQuery("SELECT column_name name, ordinal_position Column_Id, column_key, data_type, extra FROM INFORMATION_SCHEMA.COLUMNS c where table_name = @table and c.table_schema like @databaseName", "SchemaFactoryMySql.ObtainColumns")
             columnQuery.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "table", table.Name)
             columnQuery.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "databaseName", dbName)
             ' Tells the loader which type to create for this query's rows.
@@ -88,8 +88,9 @@ Public Class SchemaFactoryMySql
     End Function
 
     Public Function ObtainColumns(table As ITableDefinition) As IList(Of IColumnDefinition) Implements ISchemaFactory.ObtainColumns
-        Dim columnQuery = m_DBTypesFactory.CreateSqlQuery("SELECT column_name name, ordinal_position Column_Id, column_key, data_type, extra FROM INFORMATION_SCHEMA.COLUMNS c where table_name = @table", "SchemaFactoryMySql.ObtainColumns")
+        Dim columnQuery = m_DBTypesFactory.CreateSqlQuery("SELECT column_name name, ordinal_position Column_Id, column_key, data_type, extra FROM INFORMATION_SCHEMA.COLUMNS c where table_name = @table and c.table_schema like @databaseName", "SchemaFactoryMySql.ObtainColumns")
         columnQuery.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "table", table.Name)
+        columnQuery.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "databaseName", ObtainDatabaseNameFromConnectionString())
         Dim objectLoader = m_DBTypesFactory.CreateObjectLoader()
         Dim Columns = objectLoader.ObtainItems(Of ColumnDefinition)(m_DBTypesFactory, columnQuery)
         Dim ColumnList = New List(Of IColumnDefinition)
@@ -103,9 +104,10 @@ Public Class SchemaFactoryMySql
         ' values read into ForeignKeyDefinition.
         Str.Append("SELECT ke.referenced_table_name ReferencedTable, ke.table_name parenttable, ke.constraint_name " &
                    "FROM information_schema.KEY_COLUMN_USAGE ke " &
-                   "WHERE ke.referenced_table_name Is Not NULL")
+                   "WHERE ke.referenced_table_name Is Not NULL and ke.table_schema like @databaseName")
         Dim SqlTmp As String = Str.ToString
         Dim SqlRel = m_DBTypesFactory.CreateSqlQuery(SqlTmp, "SchemaFactoryMySql.ObtainForeignKeys")
+        SqlRel.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "databaseName", ObtainDatabaseNameFromConnectionString())
         Dim objectLoader = m_DBTypesFactory.CreateObjectLoader()
         Dim relations = objectLoader.ObtainItems(Of ForeignKeyDefinition)(m_DBTypesFactory, SqlRel)
         Dim relationsList = New List(Of IForeignKeyDefinition)

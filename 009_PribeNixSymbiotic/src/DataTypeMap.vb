@@ -91,7 +91,7 @@ Public Class DataTypeMap
             Dim m15 As DataTypeMap = CreateDataTypeMap(DbType.Int32, GetType(Int32))
             Dim m16 As DataTypeMap = CreateDataTypeMap(DbType.Int64, GetType(Int64))
             Dim m17 As DataTypeMap = CreateDataTypeMap(DbType.Object, GetType(Object))
-            Dim m18 As DataTypeMap = CreateDataTypeMap(DbType.SByte, GetType(Int64))
+            Dim m18 As DataTypeMap = CreateDataTypeMap(DbType.SByte, GetType(SByte))
             Dim m19 As DataTypeMap = CreateDataTypeMap(DbType.Single, GetType(Single))
             Dim m20 As DataTypeMap = CreateDataTypeMap(DbType.String, GetType(String))
             Dim m21 As DataTypeMap = CreateDataTypeMap(DbType.StringFixedLength, GetType(String))

@@ -38,11 +38,13 @@ Public Class DeprecationManager
     ''' Loads the table at most once, and later checks reuse the cached list.
     ''' </summary>
     Private Sub CheckDeprecated()
-        If m_DeprecatedItemsChecked = True Then
-            ' operation already carried out
-        Else
-            ObtainDeprecatedItems()
-        End If
+        SyncLock m_LockObject
+            If m_DeprecatedItemsChecked = True Then
+                ' operation already carried out
+            Else
+                ObtainDeprecatedItems()
+            End If
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -171,8 +173,10 @@ Public Class DeprecationManager
             s = m_Factory.CreateSqlQuery("Select * from Deprecated where TopicName= " & m_Factory.ObtainDatabaseParameterCharacter() & "topicname and Version= " & m_Factory.ObtainDatabaseParameterCharacter() & "version", "DeprecationManager.BuildSelectSql")
         End If
 
-        Dim a As System.Data.Common.DbParameter = m_Factory.CreateParameter(m_Factory.CreateConnection(), "topicname", DbType.String)
-        Dim b As System.Data.Common.DbParameter = m_Factory.CreateParameter(m_Factory.CreateConnection(), "version", DbType.Decimal)
+        Dim connection As System.Data.Common.DbConnection = m_Factory.CreateConnection()
+        Dim a As System.Data.Common.DbParameter = m_Factory.CreateParameter(connection, "topicname", DbType.String)
+        Dim b As System.Data.Common.DbParameter = m_Factory.CreateParameter(connection, "version", DbType.Decimal)
+        connection.Close()
 
         ' This overwrites the stored topic, so DeprecationTopic returns the placeholder
         ' afterwards.

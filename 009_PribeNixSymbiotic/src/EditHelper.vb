@@ -39,6 +39,7 @@ Public Class EditHelper
     Private m_Value As Object
     Private m_Changes As New System.Collections.Generic.Dictionary(Of String, ChangedProperty)
     Private m_factory As IDatabaseTypesFactory
+    Private m_EditLevel As Integer
 
 #End Region
 
@@ -51,6 +52,12 @@ Public Class EditHelper
     ''' </summary>
     ''' <remarks>EditBegin called with multiple nesting (and in an internal 'finally' clause) can result in multiple instances of EditEnd within the code.</remarks>
     Public Sub EditBegin()
+
+        ' A nested EditBegin keeps the snapshot of the outermost one.
+        m_EditLevel += 1
+        If m_EditLevel > 1 Then
+            Exit Sub
+        End If
 
         ' get the properties from the underlying object
         Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
@@ -73,9 +80,8 @@ Public Class EditHelper
             Dim v As New ChangedProperty
             v.PropertyName = c.MappedPropertyName
             v.OldValue = ObjectReflector.ObtainChangeTrackingPropertyValue(m_Value, c.MappedPropertyName)
-            ' Dictionary.Add throws on an existing key, so a second EditBegin on the same instance
-            ' throws.
-            m_Changes.Add(c.MappedPropertyName, v)
+            ' An edit begun after EditEnd replaces the earlier snapshot.
+            m_Changes(c.MappedPropertyName) = v
 
         Next
 
@@ -89,6 +95,7 @@ Public Class EditHelper
     ''' <remarks>EditEnd should be called in a finally clause.</remarks>
     Public Sub EditEnd()
 
+        m_EditLevel -= 1
         ' get the properties from the underlying object
         Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper()
         Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)

@@ -76,19 +76,10 @@ Public Class ObjectLoader
         Dim primaryKeyColumn As DatabaseColumn = factory.CreateObjectDatabaseMapper().ObtainPrimaryKeyColumns(items(0))(0)
         Dim parents As New List(Of Object)(items.Cast(Of Object)())
         For Each relation As DatabaseRelation In relations
-            If String.IsNullOrEmpty(relation.Sql) AndAlso Not relation.IsMany Then
-                ' LoadChildRelations reads one row of a relation that is not a collection, so each parent gets its own query.
-                For Each parent As Object In parents
-                    Dim oneParent As New List(Of Object) From {parent}
-                    relation.Sql = RelationHelper.BuildRelationSql(factory, primaryKeyColumn, oneParent, relation)
-                    RelationHelper.ProcessRelationSql(factory, primaryKeyColumn, relation, oneParent)
-                Next
-            Else
-                If String.IsNullOrEmpty(relation.Sql) Then
-                    relation.Sql = RelationHelper.BuildRelationSql(factory, primaryKeyColumn, parents, relation)
-                End If
-                RelationHelper.ProcessRelationSql(factory, primaryKeyColumn, relation, parents)
+            If String.IsNullOrEmpty(relation.Sql) Then
+                relation.Sql = RelationHelper.BuildRelationSql(factory, primaryKeyColumn, parents, relation)
             End If
+            RelationHelper.ProcessRelationSql(factory, primaryKeyColumn, relation, parents)
         Next
     End Sub
 

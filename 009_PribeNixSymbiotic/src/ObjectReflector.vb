@@ -291,9 +291,8 @@ Public NotInheritable Class ObjectReflector
                                                                                  If na IsNot Nothing Then
                                                                                      Dim rel As DatabaseRelation = BuildRelationFromPropertyInfo(prop, na, value)
                                                                                      If rel IsNot Nothing Then
-                                                                                         ' IsMany uses the same name-prefix rule as
-                                                                                         ' IsCollectionProperty, so a non-generic list type
-                                                                                         ' named like a collection is also marked as many.
+                                                                                         ' IsMany uses the same generic name-prefix rule
+                                                                                         ' as IsCollectionProperty.
                                                                                          If IsCollectionProperty(prop.PropertyType) = True Then
                                                                                              rel.IsMany = True
                                                                                          Else
@@ -323,11 +322,15 @@ Public NotInheritable Class ObjectReflector
     End Function
 
     ''' <summary>
-    ''' Classification is by type name prefix only, ignoring case. For example List(Of Order) has
-    ''' the name "List`1" and counts, while an array "Order[]" or an IEnumerable does not. Any type
-    ''' whose name merely starts with "List" also counts.
+    ''' Classification is by generic type name prefix, ignoring case. For example List(Of Order) has
+    ''' the name "List`1" and counts, while an array "Order[]" or an IEnumerable does not. A type
+    ''' that is not generic, such as a class named ListItem, has no item type and does not count.
     ''' </summary>
     Public Shared Function IsCollectionProperty(ByVal value As Type) As Boolean
+
+        If Not value.IsGenericType Then
+            Return False
+        End If
 
         If value.Name.StartsWith("IList", StringComparison.OrdinalIgnoreCase) Then
             Return True

@@ -84,6 +84,7 @@ Friend Class ParameterHelper
                         If propType.GetTypeInfo().Name = "Nullable`1" Then
                             'Note the backtick is (ascii 96)
                             basicTypeName = propType.GetTypeInfo().GenericTypeArguments(0).Name.ToLower
+                            useNullable = True
                         Else
                             basicTypeName = propType.GetTypeInfo().Name.ToLower
                         End If

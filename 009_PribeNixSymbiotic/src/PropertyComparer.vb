@@ -10,6 +10,7 @@ Public Class PropertyComparer
                                     "Point", _
                                     "Size", _
                                     "Int16", "Int32", "Int64", "Long", _
+                                    "SByte", "UInt16", "UInt32", "UInt64", "Guid", _
                                     "Single", "Short", _
                                      "Byte", _
                                     "Decimal", _
@@ -83,8 +84,10 @@ Public Class PropertyComparer
                     End If
 
                     ' The runtime type of whichever value is not Nothing decides, so an
-                    ' Object-typed property holding an Int32 counts as simple.
-                    If Not (CheckIsSimpleObject(o)) Then
+                    ' Object-typed property holding an Int32 counts as simple. In a full-tree
+                    ' compare, an object on one side only is reported below like a simple value.
+                    Dim oneSidedObject As Boolean = compareFullTree AndAlso ((val1 Is Nothing) Or (val2 Is Nothing)) AndAlso Not IsCollectionProperty(pInfo.PropertyType())
+                    If Not (CheckIsSimpleObject(o)) AndAlso Not oneSidedObject Then
 
 
                         If IsCollectionProperty(pInfo.PropertyType()) Then

@@ -46,8 +46,8 @@ Friend Class RelationHelper
 
     ''' <summary>
     ''' Runs the relation SQL and attaches every returned child to its parent. The parent lookup
-    ''' is built before the reader opens. The connection is closed only after LoadChildRelations
-    ''' has read and closed the reader.
+    ''' is built before the reader opens. The reader and the connection are closed after
+    ''' LoadChildRelations, also when it throws.
     ''' </summary>
     Public Shared Sub ProcessRelationSql(factory As IDatabaseTypesFactory, primaryKeyColumn As DatabaseColumn, relationToLoad As DatabaseRelation, parents As IList(Of Object))
 
@@ -79,8 +79,12 @@ Friend Class RelationHelper
 
         Dim rdr As DbDataReader = CommandExecuteHelper.CommandExecuteReader(factory, CommandExecutionType.CommandRead, command, "RelationHelper.ProcessRelationSql()")
         Dim seqRdr = New SequencedDataReaderResult(rdr, relationToLoad, command.CommandText)
-        LoadChildRelations(factory, seqRdr, parentLookupHash, primaryKeyColumn)
-        connection.Close()
+        Try
+            LoadChildRelations(factory, seqRdr, parentLookupHash, primaryKeyColumn)
+        Finally
+            rdr.Close()
+            connection.Close()
+        End Try
 
     End Sub
 
@@ -147,17 +151,9 @@ Friend Class RelationHelper
         ' This instance is used only to read the child's column mapping.
         Dim obj = Activator.CreateInstance(reader.Relation.ChildType)
         Dim colsChild = factory.CreateObjectDatabaseMapper().ObtainColumns(obj)
-        Dim count As Integer
+        Dim filledParents As New HashSet(Of KeyAdapter)
 
         Do While reader.DataReader.Read()
-            count += 1
-
-            ' A relation that is not IsMany takes only the first row; any later rows are left
-            ' unread.
-            If count > 1 And Not reader.Relation.IsMany Then
-                Exit Do
-            End If
-
             Dim rr As RelationResult = DataReaderHelper.DataReaderToRelationResult(factory, reader, colsChild, parentColumn, reader.Relation.ChildType)
 
             If Not rr Is Nothing Then
@@ -177,6 +173,11 @@ Friend Class RelationHelper
 
                 ' An unknown key leaves parent as Nothing, which leads to the exception below.
                 parents.TryGetValue(lookupKey, parent)
+
+                ' A relation that is not IsMany takes only the first row of each parent.
+                If Not reader.Relation.IsMany AndAlso Not filledParents.Add(lookupKey) Then
+                    Continue Do
+                End If
 
                 If Not parent Is Nothing Then
 

@@ -34,6 +34,10 @@ Public Class RelationSqlBuilderDB2
 
     Protected Overrides Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, prefix As String) As DbParameter
 
+        If col.PropertyInfo Is Nothing Then
+            col.PropertyInfo = ObjectReflector.ObtainPropertyInfo(value, col.MappedPropertyName)
+        End If
+
         Dim paramPropertyType As Type = col.PropertyInfo.PropertyType
         ' Every parameter is named "?" and prefix is ignored, so parameters are matched by
         ' position and must be added in placeholder order.
@@ -42,10 +46,6 @@ Public Class RelationSqlBuilderDB2
         Dim paramValue As Object = ObjectReflector.ObtainChangeTrackingPropertyValue(value, col.MappedPropertyName)
         If paramValue Is Nothing Then
             paramValue = DBNull.Value
-        End If
-
-        If col.PropertyInfo Is Nothing Then
-            col.PropertyInfo = ObjectReflector.ObtainPropertyInfo(value, col.MappedPropertyName)
         End If
 
         If paramPropertyType.GetTypeInfo.BaseType.Name.ToLower = "enum" Then

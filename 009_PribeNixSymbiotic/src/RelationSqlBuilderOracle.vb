@@ -56,7 +56,8 @@ Public Class RelationSqlBuilderOracle
                 sb.Append(Environment.NewLine)
             End If
 
-            If (inCounter > 200) And (i <= parents.Count - 1) Then
+            ' A new list opens only when values remain, so 201 or 402 parents end without an empty one.
+            If (inCounter > 200) And (i < parents.Count - 1) Then
                 inCounter = 0
                 sb.Append(" ) or ")
                 sb.Append(primaryKeyColumn.DatabaseColumnName)
@@ -74,16 +75,16 @@ Public Class RelationSqlBuilderOracle
     ''' </summary>
     Protected Overrides Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, prefix As String) As DbParameter
 
+        If col.PropertyInfo Is Nothing Then
+            col.PropertyInfo = ObjectReflector.ObtainPropertyInfo(value, col.MappedPropertyName)
+        End If
+
         Dim paramPropertyType As Type = col.PropertyInfo.PropertyType
         Dim param As DbParameter = factory.CreateParameter(command, ObtainSqlBuilder.CreateParameterName(col) & prefix, factory.PropertyTypeToDatabaseType(col))
         param.Direction = ParameterDirection.Input
         Dim paramValue As Object = ObjectReflector.ObtainChangeTrackingPropertyValue(value, col.MappedPropertyName)
         If paramValue Is Nothing Then
             paramValue = DBNull.Value
-        End If
-
-        If col.PropertyInfo Is Nothing Then
-            col.PropertyInfo = ObjectReflector.ObtainPropertyInfo(value, col.MappedPropertyName)
         End If
 
         ' regretfully, CLR Guids have to be convereted in this instance toByteArray.

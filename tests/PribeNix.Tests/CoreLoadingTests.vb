@@ -29,10 +29,19 @@ Public Class RecordingPostgreSqlFactory
     Implements ITracer, ISqlTracer
 
     Public ReadOnly Traced As New List(Of String)
+    Public ReadOnly Connections As New List(Of Common.DbConnection)
 
     Public Sub New()
         ConnectionString = TestSettings.PostgreSql
     End Sub
+
+    Public Overrides Function CreateConnection() As Common.DbConnection
+        Dim connection = MyBase.CreateConnection()
+        SyncLock Connections
+            Connections.Add(connection)
+        End SyncLock
+        Return connection
+    End Function
 
     Public Overrides Function CreateTracer() As ITracer
         Return Me

@@ -44,9 +44,20 @@ Public Class OrderNote
     Public Property Note As String
 End Class
 
+Public Class ListingNote
+    Public Property Text As String
+End Class
+
+Public Class OrderTrace
+    Public Property Key As Guid
+    Public Property View As OrderView
+End Class
+
 Public Class OrderLines
     <DatabaseRelationOneToMany("lines", "order_id")>
     Public Property Lines As List(Of OrderView)
+    <DatabaseRelationOneToOne("listings", "order_id", True)>
+    Public Property Listing As ListingNote
     <DatabaseRelationOneToOne("notes", "order_id", True)>
     Public Property Note As OrderView
     <DatabaseRelationTable("order_tags", ParentColumnName:="order_id", ChildColumnName:="tag_id")>
@@ -146,6 +157,8 @@ Public Class CoreMappingTests
         Assert.True(relations("Note").DeferredLoad)
         Assert.Equal(RelationshipType.RelationTable, relations("Tags").RelationshipType)
         Assert.Equal("tag_id", relations("Tags").ChildColumnName)
+        Assert.Equal(GetType(ListingNote), relations("Listing").ChildType)
+        Assert.False(relations("Listing").IsMany)
 
         Assert.Equal({"Lines", "Tags"}, ObjectReflector.ObtainRelationsToLoad(New OrderLines).Select(Function(r) r.ParentsChildPropertyName).OrderBy(Function(n) n))
     End Sub
@@ -173,6 +186,16 @@ Public Class CoreMappingTests
 
         edit.EditCancel()
         Assert.Equal(1, row.Qty)
+
+        edit.EditBegin()
+        row.Qty = 2
+        edit.EditBegin()
+        row.Qty = 3
+        edit.EditEnd()
+        edit.EditCancel()
+        edit.EditEnd()
+        Assert.Equal(1, row.Qty)
+        Assert.Equal(1, edit.ObtainChange("Qty").OldValue)
     End Sub
 
     <Fact>
@@ -182,6 +205,11 @@ Public Class CoreMappingTests
         Dim differences = comparer.Compare(first, New OrderView With {.Id = 1, .Note = "b"})
         Assert.Equal("Note", differences.Single().PropertyName)
         Assert.Equal("b", differences.Single().Value2)
+
+        Assert.Equal("Key", comparer.Compare(New OrderTrace With {.Key = Guid.NewGuid()}, New OrderTrace With {.Key = Guid.NewGuid()}).Single().PropertyName)
+        Dim nested = comparer.Compare(New OrderTrace With {.View = first}, New OrderTrace, True, "Root").Single()
+        Assert.Equal("View", nested.PropertyName)
+        Assert.Same(first, nested.Value1)
 
         Dim lists = comparer.CompareLists(New List(Of Integer) From {1, 2}, New List(Of Integer) From {1, 3, 4}, "Lines")
         Assert.Equal({3, 4}, lists.Select(Function(d) d.Value2).Cast(Of Integer))

@@ -108,7 +108,7 @@ Public Class CoreRelationTests
         Assert.Equal("vip", customers(2).Tags.Single().Label)
         Assert.Null(customers(1).Tags)
         Assert.Null(customers(0).DeferredOrders)
-        Assert.Equal(5, factory.Traced.Where(Function(t) t.StartsWith("ProcessRelationSql")).Count())
+        Assert.Equal(3, factory.Traced.Where(Function(t) t.StartsWith("ProcessRelationSql")).Count())
     End Sub
 
     <Fact>
@@ -121,7 +121,9 @@ Public Class CoreRelationTests
 
     <Fact>
     Public Sub ChildWithoutItsParentIsRefused()
-        Assert.Throws(Of DatabaseParentChildRelationException)(Sub() LoadCustomers(Of RelOrphanCustomer)(New RecordingPostgreSqlFactory))
+        Dim factory As New RecordingPostgreSqlFactory
+        Assert.Throws(Of DatabaseParentChildRelationException)(Sub() LoadCustomers(Of RelOrphanCustomer)(factory))
+        Assert.All(factory.Connections, Sub(c) Assert.Equal(ConnectionState.Closed, c.State))
     End Sub
 
     <Fact>
@@ -132,6 +134,19 @@ Public Class CoreRelationTests
         Dim sql = factory.CreateRelationSQLBuilder().BuildIn(parents, key)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(sql, " \) or order_id in \(").Count)
         Assert.Contains("201 ) or order_id in (202, 203", sql.Replace(Environment.NewLine, ""))
+        Assert.DoesNotContain(" or ", factory.CreateRelationSQLBuilder().BuildIn(parents.Take(201).ToList(), key))
+    End Sub
+
+    <Fact>
+    Public Sub OracleAndDB2ParametersFindAMissingPropertyInfo()
+        Dim factory As New DatabaseTypesFactorySqlServer
+        For Each builder As RelationSqlBuilderSqlServer In {New RelationSqlBuilderOracle(factory), New RelationSqlBuilderDB2(factory)}
+            Dim column = ObjectReflector.ObtainPrimaryKeyColumns(factory, New RelOrder).Single()
+            column.PropertyInfo = Nothing
+            Dim create = builder.GetType().GetMethod("CreateParameter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim parameter As Common.DbParameter = create.Invoke(builder, {factory, New SqlClient.SqlCommand(), column, New RelOrder With {.Id = 7}, ""})
+            Assert.Equal(7, parameter.Value)
+        Next
     End Sub
 
     <Fact>

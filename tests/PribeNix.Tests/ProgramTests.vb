@@ -106,6 +106,18 @@ Public Class ProgramTests
                      Find(Of DataGridView)(form, "dgColumns").Rows.Cast(Of DataGridViewRow).Select(Function(r) Bound(Of IColumnDefinition)(r).ColumnName))
         Assert.Equal({"Default C# ICloneable", "Default VB ICloneable"}, Find(Of ComboBox)(form, "cmbInterfaces").Items.Cast(Of TemplateInfo).Select(Function(t) t.Name).OrderBy(Function(n) n))
         Assert.Equal(8, Find(Of ComboBox)(form, "cmbDefaultProprtyTemplate").Items.Count)
+
+        Dim captions As New List(Of String)
+        WhenShown("FormDatabaseConnection", Sub(dialog)
+                                                Choose(dialog, "Sqlite", "Data Source=" & Path.Combine(m_Profile.Home, "missing", "x.db"))
+                                                Answer(DialogResult.OK, captions)
+                                                Find(Of Button)(dialog, "btnAnalize").PerformClick()
+                                            End Sub)
+        ToolButton(form, "tsbOpenDatabase").PerformClick()
+        Find(Of CheckBox)(form, "cbIncludeAll").Checked = True
+        Assert.Equal({"Connection failed"}, captions)
+        Assert.Equal(m_Profile.Sqlite, Find(Of TextBox)(form, "tbConnection").Text)
+        Assert.All(tables.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.True(Bound(Of ITableDefinition)(r).Include))
         Close(form)
     End Sub
 
@@ -138,6 +150,7 @@ Public Class ProgramTests
     <Fact>
     Public Sub SettingsChooseTheLanguageAndInitialiseTemplatesTypesAndIncludes()
         Dim form = ShowProgram()
+        form.LoadDatabaseSchema(ProgramProfile.Schema("Sqlite"), m_Profile.Config & "\", m_Profile.Sqlite)
         form.LoadDatabaseSchema(ProgramProfile.Schema("MySql"), m_Profile.Config & "\", TestSettings.MySql)
         Find(Of TabControl)(form, "TabControl2").SelectedTab = Find(Of TabPage)(form, "tpSettings")
         Find(Of RadioButton)(form, "rbVB").Checked = True
@@ -156,6 +169,12 @@ Public Class ProgramTests
         Assert.Equal({"integer", "string", "object", "object"}, customer.Columns.Select(Function(c) c.PropertyType))
         Assert.All(Find(Of DataGridView)(form, "dgTablesViews").Rows.Cast(Of DataGridViewRow), Sub(r) Assert.True(Bound(Of ITableDefinition)(r).Include))
         Assert.All(customer.Columns, Sub(c) Assert.False(c.Include))
+        Dim combo = Function(grid As String, column As String) CType(CType(Find(Of DataGridView)(form, grid).Columns(column), DataGridViewComboBoxColumn).DataSource, IEnumerable(Of TemplateInfo))
+        Assert.Contains(customer.ObjectTemplate, combo("dgTablesViews", "Class Template"))
+        Assert.Contains(customer.Columns(0).Template, combo("dgColumns", "Property Template"))
+        Dim columnGrid = Find(Of DataGridView)(form, "dgColumns")
+        columnGrid.Sort(columnGrid.Columns("ColumnName"), System.ComponentModel.ListSortDirection.Descending)
+        Assert.All(columnGrid.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Same(Bound(Of IColumnDefinition)(r).Template, r.Cells("Property Template").Value))
         Close(form)
     End Sub
 
@@ -252,9 +271,10 @@ Public Class ProgramTests
     End Sub
 
     <Theory>
-    <InlineData(Language.CSharp)>
-    <InlineData(Language.VisualBasic)>
-    Public Sub DefaultTemplatesGiveCodeThatCompilesAgainstTheLibrary(language As Language)
+    <InlineData(Language.CSharp, False)>
+    <InlineData(Language.VisualBasic, False)>
+    <InlineData(Language.VisualBasic, True)>
+    Public Sub DefaultTemplatesGiveCodeThatCompilesAgainstTheLibrary(language As Language, dontAddAttributes As Boolean)
         Dim schema = ProgramProfile.Schema("MySql")
         Dim database As New DatabaseDefinition()
         Dim form As New FormCodeConfigure()
@@ -265,7 +285,7 @@ Public Class ProgramTests
         table.ImplementsTemplates.Add(database.InterfaceTemplates.Single(Function(t) t.Name = prefix & " ICloneable"))
         Dim settings As New BuildSettings With {
             .Language = language, .IncludeNamespace = True, .NamespaceName = "Acme.Data", .MakeClassesPartial = True,
-            .MakeClassesSerializable = True, .AddDebuggerDisplayAttributes = True, .MakeNullableColumnsNullableTypes = True,
+            .MakeClassesSerializable = True, .AddDebuggerDisplayAttributes = True, .MakeNullableColumnsNullableTypes = True, .DontAddORMAttributes = dontAddAttributes,
             .LibraryImports = If(language = Language.CSharp, "using PribeNix.Symbiotic;", "Imports PribeNix.Symbiotic") & Environment.NewLine}
         database.SetProperties(settings)
 
@@ -283,6 +303,28 @@ Public Class ProgramTests
         Using stream As New MemoryStream()
             Assert.Empty(compilation.Emit(stream).Diagnostics.Where(Function(d) d.Severity = DiagnosticSeverity.Error))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TemplateHeaderIsFoundBelowTheFirstLine()
+        Dim folder = Directory.CreateDirectory(Path.Combine(m_Profile.Home, "templates")).FullName
+        File.WriteAllLines(Path.Combine(folder, "Column.txt"), {"' a property", "@Column:Second Line Column", "[PropertyName]"})
+        Dim database As New DatabaseDefinition()
+        Dim form As New FormCodeConfigure()
+        database.Initialize(ProgramProfile.Schema("Sqlite"), ProgramProfile.Schema("Sqlite").ObtainDatabaseTypesFactory(), folder & "\", m_Profile.Sqlite, form)
+        form.Dispose()
+        Assert.Equal("Second Line Column", Assert.Single(database.TemplatesProperties).Name)
+    End Sub
+
+    <Fact>
+    Public Sub SortingPutsNothingFirstAndResetsTheViews()
+        Dim list As New SortedBindingList(Of TemplateInfo)
+        list.AddRange({New TemplateInfo With {.Name = "b"}, New TemplateInfo, New TemplateInfo With {.Name = "a"}})
+        Dim changes As New List(Of System.ComponentModel.ListChangedType)
+        AddHandler list.ListChanged, Sub(sender, e) changes.Add(e.ListChangedType)
+        CType(list, System.ComponentModel.IBindingList).ApplySort(System.ComponentModel.TypeDescriptor.GetProperties(GetType(TemplateInfo))("Name"), System.ComponentModel.ListSortDirection.Ascending)
+        Assert.Equal({Nothing, "a", "b"}, list.Select(Function(t) t.Name))
+        Assert.Equal(System.ComponentModel.ListChangedType.Reset, Assert.Single(changes))
     End Sub
 
     <Fact>

@@ -27,8 +27,8 @@ Public Class ProviderSqliteTests
         m_Schema.SetConnectionString("Data Source=" & m_File)
         Dim factory = m_Schema.ObtainDatabaseTypesFactory()
         factory.ConnectionString = "Data Source=" & m_File
-        ExecuteOn(factory, "create table provider_item (item_id integer primary key, item_name varchar(40), price decimal)",
-                "insert into provider_item values (1, 'Ann', 2.5), (2, 'Bob', null)")
+        ExecuteOn(factory, "create table provider_item (item_id integer primary key, item_name varchar(40), price decimal, stock bigint, weight real, ratio double, active boolean, added date, rate decimal(10,2))",
+                "insert into provider_item (item_id, item_name, price) values (1, 'Ann', 2.5), (2, 'Bob', null)")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -40,9 +40,9 @@ Public Class ProviderSqliteTests
         Dim table = Assert.Single(m_Schema.ObtainTables())
 
         Assert.Equal("provider_item", table.Name)
-        Assert.Equal({"item_id", "item_name", "price"}, table.Columns.Select(Function(c) c.ColumnName))
-        Assert.Equal({"Int32", "String", "Decimal"}, table.Columns.Select(Function(c) c.DataType.ToString()))
-        Assert.Equal({True, False, False}, table.Columns.Select(Function(c) c.IsPrimaryKey))
+        Assert.Equal({"item_id", "item_name", "price", "stock", "weight", "ratio", "active", "added", "rate"}, table.Columns.Select(Function(c) c.ColumnName))
+        Assert.Equal({"Int32", "String", "Decimal", "Int64", "Double", "Double", "Boolean", "Date", "Decimal"}, table.Columns.Select(Function(c) c.DataType.ToString()))
+        Assert.Equal({True, False, False, False, False, False, False, False, False}, table.Columns.Select(Function(c) c.IsPrimaryKey))
     End Sub
 
     <Fact>

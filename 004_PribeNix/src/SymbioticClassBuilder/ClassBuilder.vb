@@ -129,21 +129,25 @@ Namespace SymbioticClassBuilder
     Private Shared Function BuildObjectAttributes(settings As BuildSettings, tableDefinition As ITableDefinition) As StringBuilder
       Dim objectAttributes As New StringBuilder
 
+      ' Each attribute ends without a break, and a break goes before each one that follows
+      ' another, so a Visual Basic line continuation is never followed by a blank line.
       If settings.MakeClassesSerializable Then
         Dim serializable = ObtainSerializableAttribute(settings.Language)
         objectAttributes.Append(serializable)
-        objectAttributes.Append(System.Environment.NewLine)
       End If
 
       If settings.DontAddORMAttributes = False Then
         Dim databaseTable = ObtainDatabaseTableAttribute(settings.Language, tableDefinition.Name)
+        If objectAttributes.Length > 0 Then
+          objectAttributes.Append(System.Environment.NewLine)
+        End If
         objectAttributes.Append(databaseTable)
       End If
 
       If settings.AddDebuggerDisplayAttributes Then
-        ' The break goes before this attribute because the DatabaseTable attribute ends without
-        ' one.
-        objectAttributes.Append(System.Environment.NewLine)
+        If objectAttributes.Length > 0 Then
+          objectAttributes.Append(System.Environment.NewLine)
+        End If
         Dim debugTable = ObtainDebuggerDisplayAttribute(settings.Language, tableDefinition)
         objectAttributes.Append(debugTable)
 

@@ -62,7 +62,7 @@ Public Class DatabaseDefinition
         Dim foundTemplate As Boolean
         For index = 0 To files.Length - 1
             Try
-                Dim streamReader As New StreamReader(files(index))
+                Using streamReader As New StreamReader(files(index))
                 status.UpdateStatus("Processing template: " + files(index))
                 While Not streamReader.EndOfStream
                     Dim line As String = streamReader.ReadLine()
@@ -90,7 +90,6 @@ Public Class DatabaseDefinition
                         lst.Add(template)
                         foundTemplate = True
                     End If
-                    line = streamReader.ReadLine()
                     If foundTemplate Then
                         ' Stops at the first header, so any later headers in the same file are
                         ' ignored.
@@ -101,6 +100,7 @@ Public Class DatabaseDefinition
                     streamReader.Close()
                     foundTemplate = False
                 End If
+                End Using
             Catch ex As Exception
                 ' The error is shown and loading continues with the next file.
                 MessageBox.Show("Error loading template: " + Environment.NewLine + files(index) + Environment.NewLine + ex.ToString(), "Template Error. Line= " + index.ToString())

@@ -75,7 +75,8 @@ Public Class DatabaseTypesFactoryPostgreSql
 
     Catch ex As Exception
       ' The original exception is kept as the inner exception, so the cause of the failed Open is
-      ' still available.
+      ' still available. The connection that did not open is released first.
+      bCon.Dispose()
       Throw New Exception("Error creating connection. Connection Count= " & m_ConnectionCount.ToString, ex)
     End Try
     ' This is reached only after Open succeeds, so the trace lists only opened connections.

@@ -81,7 +81,8 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
                 }
                 else
                 {
-                    switch (mType)
+                    // A declared size, as in decimal(10,2), is not part of the type's name.
+                    switch (mType.Split('(')[0].Trim())
                     {
                         case "integer":
                             m_DataType = System.Data.DbType.Int32;
@@ -95,6 +96,9 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
                         case "int":
                             m_DataType = System.Data.DbType.Int32;
                             break;
+                        case "bigint":
+                            m_DataType = System.Data.DbType.Int64;
+                            break;
                         case "string":
                             m_DataType = System.Data.DbType.String;
                             break;
@@ -102,7 +106,7 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
                             m_DataType = System.Data.DbType.String;
                             break;
                         case "blob":
-                            m_DataType = System.Data.DbType.String;
+                            m_DataType = System.Data.DbType.Binary;
                             break;
                         case "datetime":
                             m_DataType = System.Data.DbType.DateTime;
@@ -110,10 +114,22 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
                         case "smalldatetime":
                             m_DataType = System.Data.DbType.DateTime;
                             break;
+                        case "date":
+                            m_DataType = System.Data.DbType.Date;
+                            break;
                         case "bit":
                             m_DataType = System.Data.DbType.Boolean;
                             break;
+                        case "boolean":
+                            m_DataType = System.Data.DbType.Boolean;
+                            break;
                         case "float":
+                            m_DataType = System.Data.DbType.Double;
+                            break;
+                        case "real":
+                            m_DataType = System.Data.DbType.Double;
+                            break;
+                        case "double":
                             m_DataType = System.Data.DbType.Double;
                             break;
                         case "numeric":
@@ -143,6 +159,7 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
 
             set
             {
+                m_ConvertPrimaryKey = value;
                 if (value > 0)
                 {
                     m_IsPrimaryKey = true;

@@ -35,9 +35,10 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
     /// <returns></returns>
     public override System.Data.Common.DbConnection CreateConnection()
         {
+            SQLiteConnection conn = null;
             try
             {
-                SQLiteConnection conn = new SQLiteConnection(this.ConnectionString);
+                conn = new SQLiteConnection(this.ConnectionString);
                 conn.Open();
                 lock (m_LockObject)
                 {
@@ -48,6 +49,7 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
             }
             catch (SQLiteException ex)
             {
+                conn?.Dispose();
                 if (ex.Message.Contains("database is locked"))
                 {
                     lock (m_LockObject)
@@ -73,6 +75,7 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
             }
             catch (Exception ex)
             {
+                conn?.Dispose();
                 throw new DatabaseConnectionException("Error creating a connection.", ex);
             }
         }
