@@ -163,19 +163,19 @@ Public Class DeprecationManager
 
     Protected Overridable Sub BuildSelectSql()
 
-        Dim s As ISqlQuery
+        Dim query As ISqlQuery
 
         ' DB2LUW uses positional ? markers, so the parameters must be added in the order topic,
         ' then version.
         If m_Factory.DatabaseType() = DatabaseType.DB2LUW Then
-            s = m_Factory.CreateSqlQuery("Select * from Deprecated where TopicName= ? and Version= ?", "DeprecationManager.BuildSelectSql")
+            query = m_Factory.CreateSqlQuery("Select * from Deprecated where TopicName= ? and Version= ?", "DeprecationManager.BuildSelectSql")
         Else
-            s = m_Factory.CreateSqlQuery("Select * from Deprecated where TopicName= " & m_Factory.ObtainDatabaseParameterCharacter() & "topicname and Version= " & m_Factory.ObtainDatabaseParameterCharacter() & "version", "DeprecationManager.BuildSelectSql")
+            query = m_Factory.CreateSqlQuery("Select * from Deprecated where TopicName= " & m_Factory.ObtainDatabaseParameterCharacter() & "topicname and Version= " & m_Factory.ObtainDatabaseParameterCharacter() & "version", "DeprecationManager.BuildSelectSql")
         End If
 
         Dim connection As System.Data.Common.DbConnection = m_Factory.CreateConnection()
-        Dim a As System.Data.Common.DbParameter = m_Factory.CreateParameter(connection, "topicname", DbType.String)
-        Dim b As System.Data.Common.DbParameter = m_Factory.CreateParameter(connection, "version", DbType.Decimal)
+        Dim topicParameter As System.Data.Common.DbParameter = m_Factory.CreateParameter(connection, "topicname", DbType.String)
+        Dim versionParameter As System.Data.Common.DbParameter = m_Factory.CreateParameter(connection, "version", DbType.Decimal)
         connection.Close()
 
         ' This overwrites the stored topic, so DeprecationTopic returns the placeholder
@@ -184,12 +184,12 @@ Public Class DeprecationManager
             m_DeprecationTopic = "X"
         End If
 
-        a.Value = m_DeprecationTopic
-        b.Value = m_ApplicationVersion
-        s.AddParameter(a)
-        s.AddParameter(b)
+        topicParameter.Value = m_DeprecationTopic
+        versionParameter.Value = m_ApplicationVersion
+        query.AddParameter(topicParameter)
+        query.AddParameter(versionParameter)
 
-        m_DeprecationSql = s
+        m_DeprecationSql = query
 
     End Sub
 
@@ -199,15 +199,15 @@ Public Class DeprecationManager
 
     Public Overridable Function ObtainDeprecatedItems() As System.Collections.Generic.IList(Of DeprecatedItem)
 
-        Dim factory As IObjectLoader = m_Factory.CreateObjectLoader()
+        Dim loader As IObjectLoader = m_Factory.CreateObjectLoader()
 
         Try
             ' Replaces the list only on success. After a failure the previous items, or an empty
             ' list, stay in place.
-            m_DeprecatedItems = factory.ObtainItems(Of DeprecatedItem)(m_Factory, m_DeprecationSql)
-        Catch DatabaseReadException As DatabaseReadException
+            m_DeprecatedItems = loader.ObtainItems(Of DeprecatedItem)(m_Factory, m_DeprecationSql)
+        Catch ex As DatabaseReadException
             ' nothing more we can do really
-            m_Errors.Add(DatabaseReadException)
+            m_Errors.Add(ex)
         End Try
 
         ' The flag is set even after a read failure, so the load is not retried until

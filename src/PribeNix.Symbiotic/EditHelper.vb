@@ -60,10 +60,10 @@ Public Class EditHelper
         End If
 
         ' get the properties from the underlying object
-        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
+        Dim mapper As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
         ' Columns are fetched again on each call, so all edit methods must see the same mapped
         ' property names.
-        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
+        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = mapper.ObtainColumns(m_Value)
 
         For i As Integer = 0 To cs.Count - 1
 
@@ -97,8 +97,8 @@ Public Class EditHelper
 
         m_EditLevel -= 1
         ' get the properties from the underlying object
-        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper()
-        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
+        Dim mapper As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper()
+        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = mapper.ObtainColumns(m_Value)
 
         ' EditBegin must have run first, because the indexer throws KeyNotFoundException for a
         ' property that has no snapshot.
@@ -126,8 +126,8 @@ Public Class EditHelper
     ''' </summary>
     Public Sub EditCancel()
 
-        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
-        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
+        Dim mapper As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
+        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = mapper.ObtainColumns(m_Value)
 
         ' Restores only OldValue. NewValue and the recorded changes are left unchanged.
         For i As Integer = 0 To cs.Count - 1
@@ -164,8 +164,8 @@ Public Class EditHelper
 
         ' get the properties from the underlying object
 
-        Dim ol As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
-        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = ol.ObtainColumns(m_Value)
+        Dim mapper As IObjectDatabaseMapper = m_factory.CreateObjectDatabaseMapper
+        Dim cs As System.Collections.Generic.IList(Of DatabaseColumn) = mapper.ObtainColumns(m_Value)
 
         For i As Integer = 0 To cs.Count - 1
             Dim c As DatabaseColumn = cs(i)

@@ -76,9 +76,9 @@ Public NotInheritable Class ObjectReflector
             Dim attribs() As Object = prop.GetCustomAttributes(GetType(DatabaseColumnAttribute), False)
             If attribs IsNot Nothing Then
                 For Each attrib In attribs
-                    Dim na As DatabaseColumnAttribute = TryCast(attrib, DatabaseColumnAttribute)
-                    If na IsNot Nothing Then
-                        Dim col As New DatabaseColumn(na, prop)
+                    Dim columnAttribute As DatabaseColumnAttribute = TryCast(attrib, DatabaseColumnAttribute)
+                    If columnAttribute IsNot Nothing Then
+                        Dim col As New DatabaseColumn(columnAttribute, prop)
 
                         If factory.DatabaseType = DatabaseType.Oracle Then
 
@@ -116,9 +116,9 @@ Public NotInheritable Class ObjectReflector
         End If
         ' The list is filled from a ConcurrentBag, whose enumeration order is not defined, so
         ' callers cannot rely on the columns following property declaration order.
-        Dim xx As New List(Of DatabaseColumn)
-        xx.AddRange(bag)
-        Return xx
+        Dim columns As New List(Of DatabaseColumn)
+        columns.AddRange(bag)
+        Return columns
     End Function
 
     ''' <summary>
@@ -126,10 +126,10 @@ Public NotInheritable Class ObjectReflector
     ''' are not considered. A Nothing value throws NullReferenceException.
     ''' </summary>
     Public Shared Function ContainsAttribute(ByVal value As Object, ByVal attribute As Type, ByVal inherit As Boolean) As Boolean
-        Dim propsStaereInEntenteSignifiquant() As System.Reflection.PropertyInfo = Nothing
-        propsStaereInEntenteSignifiquant = value.GetType.GetProperties
-        For x As Integer = 0 To propsStaereInEntenteSignifiquant.Length - 1
-            Dim p As System.Reflection.PropertyInfo = propsStaereInEntenteSignifiquant(x)
+        Dim props() As System.Reflection.PropertyInfo = Nothing
+        props = value.GetType.GetProperties
+        For x As Integer = 0 To props.Length - 1
+            Dim p As System.Reflection.PropertyInfo = props(x)
 
             Dim a() As Object = p.GetCustomAttributes(attribute, inherit)
             If a.Length > 0 Then
@@ -182,8 +182,8 @@ Public NotInheritable Class ObjectReflector
         If TypeOf value Is DeprecatedItem = False Then
             If tables.Count > 0 Then
                 If factory.CheckForDeprecatedItems = True Then
-                    Dim dbtable As DeprecationManager = factory.CreateDeprecationManager
-                    dbtable.CheckTableName(tables.ToList(0))
+                    Dim mgr As DeprecationManager = factory.CreateDeprecationManager
+                    mgr.CheckTableName(tables.ToList(0))
                 End If
                 If tables.Count > 0 Then
                     Return tables.ToList(0)
@@ -222,8 +222,8 @@ Public NotInheritable Class ObjectReflector
         If TypeOf value Is DeprecatedItem = False Then
             If tables.Count > 0 Then
                 If factory.CheckForDeprecatedItems = True Then
-                    Dim dbtable As DeprecationManager = factory.CreateDeprecationManager
-                    dbtable.CheckTableName(tables.ToList(0))
+                    Dim mgr As DeprecationManager = factory.CreateDeprecationManager
+                    mgr.CheckTableName(tables.ToList(0))
                 End If
                 If tables.Count > 0 Then
                     Return tables.ToList(0)
@@ -255,8 +255,8 @@ Public NotInheritable Class ObjectReflector
         If TypeOf value Is DeprecatedItem = False Then
             If tables.Count > 0 Then
                 If factory.CheckForDeprecatedItems = True Then
-                    Dim dbtable As DeprecationManager = factory.CreateDeprecationManager
-                    dbtable.CheckTableName(tables.ToList(0))
+                    Dim mgr As DeprecationManager = factory.CreateDeprecationManager
+                    mgr.CheckTableName(tables.ToList(0))
                 End If
             End If
         End If
@@ -287,9 +287,9 @@ Public NotInheritable Class ObjectReflector
                                           If attribs IsNot Nothing Then
 
                                               Parallel.For(0, attribs.Count, Sub(y)
-                                                                                 Dim na As DatabaseRelationAttribute = TryCast(attribs(y), DatabaseRelationAttribute)
-                                                                                 If na IsNot Nothing Then
-                                                                                     Dim rel As DatabaseRelation = BuildRelationFromPropertyInfo(prop, na, value)
+                                                                                 Dim relAttribute As DatabaseRelationAttribute = TryCast(attribs(y), DatabaseRelationAttribute)
+                                                                                 If relAttribute IsNot Nothing Then
+                                                                                     Dim rel As DatabaseRelation = BuildRelationFromPropertyInfo(prop, relAttribute, value)
                                                                                      If rel IsNot Nothing Then
                                                                                          ' IsMany uses the same generic name-prefix rule
                                                                                          ' as IsCollectionProperty.
@@ -352,32 +352,32 @@ Public NotInheritable Class ObjectReflector
     ''' kind returns Nothing, and ObtainRelations then drops it.
     ''' </summary>
     Public Shared Function BuildRelationFromPropertyInfo(ByVal prop As System.Reflection.PropertyInfo, ByVal relAttribute As DatabaseRelationAttribute, ByVal value As Object) As DatabaseRelation
-        Dim relX = TryCast(relAttribute, DatabaseRelationTableAttribute)
-        If relX IsNot Nothing Then
-            Return BuildRelationFromPropertyInfo(prop, relX, value)
+        Dim tableAttribute = TryCast(relAttribute, DatabaseRelationTableAttribute)
+        If tableAttribute IsNot Nothing Then
+            Return BuildRelationFromPropertyInfo(prop, tableAttribute, value)
         End If
 
-        Dim relY As DatabaseRelationOneToOneAttribute = TryCast(relAttribute, DatabaseRelationOneToOneAttribute)
-        If relY IsNot Nothing Then
-            Return BuildRelationFromPropertyInfo(prop, relY, value)
+        Dim oneToOneAttribute As DatabaseRelationOneToOneAttribute = TryCast(relAttribute, DatabaseRelationOneToOneAttribute)
+        If oneToOneAttribute IsNot Nothing Then
+            Return BuildRelationFromPropertyInfo(prop, oneToOneAttribute, value)
         End If
 
-        Dim relZ As DatabaseRelationOneToManyAttribute = TryCast(relAttribute, DatabaseRelationOneToManyAttribute)
-        If relZ IsNot Nothing Then
-            Return BuildRelationFromPropertyInfo(prop, relZ, value)
+        Dim oneToManyAttribute As DatabaseRelationOneToManyAttribute = TryCast(relAttribute, DatabaseRelationOneToManyAttribute)
+        If oneToManyAttribute IsNot Nothing Then
+            Return BuildRelationFromPropertyInfo(prop, oneToManyAttribute, value)
         End If
         Return Nothing
     End Function
 
     Public Shared Function BuildRelationFromPropertyInfo(ByVal prop As System.Reflection.PropertyInfo, ByVal relAttribute As DatabaseRelationSingleObjectAttribute, ByVal value As Object) As DatabaseRelation
-        Dim relx As New DatabaseRelation
-        relx.ParentChildRelationTableName = relAttribute.TableName
-        relx.DeferredLoad = relAttribute.DeferredLoad
-        relx.Sql = relAttribute.RelationSql
-        relx.ParentsChildPropertyName = prop.Name
-        relx.RelationshipType = RelationshipType.SingleObject
+        Dim relation As New DatabaseRelation
+        relation.ParentChildRelationTableName = relAttribute.TableName
+        relation.DeferredLoad = relAttribute.DeferredLoad
+        relation.Sql = relAttribute.RelationSql
+        relation.ParentsChildPropertyName = prop.Name
+        relation.RelationshipType = RelationshipType.SingleObject
 
-        relx.IdPropertyName = relAttribute.IdPropertyName
+        relation.IdPropertyName = relAttribute.IdPropertyName
 
         ' The property is looked up again by name on the runtime type of value rather than taken
         ' from prop, so a property redeclared under the same name can make GetProperty throw
@@ -385,77 +385,77 @@ Public NotInheritable Class ObjectReflector
         Dim pType As Type = value.GetType.GetProperty(prop.Name).PropertyType
         If IsCollectionProperty(pType) = True Then
             'is collection
-            relx.ChildType = pType.GetGenericArguments()(0)
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType.GetGenericArguments()(0)
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         Else
-            relx.ChildType = pType
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         End If
     End Function
     Public Shared Function BuildRelationFromPropertyInfo(ByVal prop As System.Reflection.PropertyInfo, ByVal relAttribute As DatabaseRelationTableAttribute, ByVal value As Object) As DatabaseRelation
-        Dim relx As New DatabaseRelation
-        relx.ParentChildRelationTableName = relAttribute.TableName
-        relx.DeferredLoad = relAttribute.DeferredLoad
-        relx.DeleteRelationOnly = relAttribute.DeleteRelationOnly
-        relx.ParentColumnName = relAttribute.ParentColumnName
-        relx.ChildColumnName = relAttribute.ChildColumnName
-        relx.Sql = relAttribute.RelationSql
-        relx.RelationshipType = RelationshipType.RelationTable
+        Dim relation As New DatabaseRelation
+        relation.ParentChildRelationTableName = relAttribute.TableName
+        relation.DeferredLoad = relAttribute.DeferredLoad
+        relation.DeleteRelationOnly = relAttribute.DeleteRelationOnly
+        relation.ParentColumnName = relAttribute.ParentColumnName
+        relation.ChildColumnName = relAttribute.ChildColumnName
+        relation.Sql = relAttribute.RelationSql
+        relation.RelationshipType = RelationshipType.RelationTable
 
 
         Dim pType As Type = value.GetType.GetProperty(prop.Name).PropertyType
         If IsCollectionProperty(pType) = True Then
             'is collection
-            relx.ChildType = pType.GetGenericArguments()(0)
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType.GetGenericArguments()(0)
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         Else
-            relx.ChildType = pType
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         End If
     End Function
 
     Public Shared Function BuildRelationFromPropertyInfo(ByVal prop As System.Reflection.PropertyInfo, ByVal relAttribute As DatabaseRelationOneToOneAttribute, ByVal value As Object) As DatabaseRelation
-        Dim relx As New DatabaseRelation
-        relx.ParentChildRelationTableName = relAttribute.TableName
-        relx.DeferredLoad = relAttribute.DeferredLoad
-        relx.ParentColumnName = relAttribute.ParentColumnName
-        relx.Sql = relAttribute.RelationSql
-        relx.RelationshipType = RelationshipType.OneToOne
+        Dim relation As New DatabaseRelation
+        relation.ParentChildRelationTableName = relAttribute.TableName
+        relation.DeferredLoad = relAttribute.DeferredLoad
+        relation.ParentColumnName = relAttribute.ParentColumnName
+        relation.Sql = relAttribute.RelationSql
+        relation.RelationshipType = RelationshipType.OneToOne
 
         Dim pType As Type = value.GetType.GetProperty(prop.Name).PropertyType
         If IsCollectionProperty(pType) = True Then
             'is collection
-            relx.ChildType = pType.GetGenericArguments()(0)
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType.GetGenericArguments()(0)
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         Else
-            relx.ChildType = pType
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         End If
     End Function
     Public Shared Function BuildRelationFromPropertyInfo(ByVal prop As System.Reflection.PropertyInfo, ByVal relAttribute As DatabaseRelationOneToManyAttribute, ByVal value As Object) As DatabaseRelation
-        Dim relx As New DatabaseRelation
-        relx.ParentChildRelationTableName = relAttribute.TableName
-        relx.DeferredLoad = relAttribute.DeferredLoad
-        relx.ParentColumnName = relAttribute.ParentColumnName
-        relx.Sql = relAttribute.RelationSql
-        relx.RelationshipType = RelationshipType.OneToMany
+        Dim relation As New DatabaseRelation
+        relation.ParentChildRelationTableName = relAttribute.TableName
+        relation.DeferredLoad = relAttribute.DeferredLoad
+        relation.ParentColumnName = relAttribute.ParentColumnName
+        relation.Sql = relAttribute.RelationSql
+        relation.RelationshipType = RelationshipType.OneToMany
 
         Dim pType As Type = value.GetType.GetProperty(prop.Name).PropertyType
         If IsCollectionProperty(pType) = True Then
             'is collection
-            relx.ChildType = pType.GetGenericArguments()(0)
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType.GetGenericArguments()(0)
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         Else
-            relx.ChildType = pType
-            relx.ParentsChildPropertyName = prop.Name
-            Return relx
+            relation.ChildType = pType
+            relation.ParentsChildPropertyName = prop.Name
+            Return relation
         End If
     End Function
 

@@ -274,9 +274,9 @@ Friend Class ParameterHelper
                         ' being stored on the object. If parsing fails, the property gets Date's
                         ' default value.
                         If parm.Value.GetType().Name = "OracleTimeStampLTZ" Then
-                            Dim test As Date
-                            Date.TryParse(parm.Value.ToString, test)
-                            col.PropertyInfo.SetValue(value, test)
+                            Dim rowVersionDate As Date
+                            Date.TryParse(parm.Value.ToString, rowVersionDate)
+                            col.PropertyInfo.SetValue(value, rowVersionDate)
                         Else
                             col.PropertyInfo.SetValue(value, parm.Value)
                         End If

@@ -181,8 +181,8 @@ Friend Class RelationHelper
 
                 If Not parent Is Nothing Then
 
-                    Dim childType As String = rr.ChildItem.GetType().GetTypeInfo().Name
-                    Dim perf = PerformanceTracker.CheckObjectForPerfEnlist(parent, "LoadChildRelations: (Item) : Type= " & childType)
+                    Dim childTypeName As String = rr.ChildItem.GetType().GetTypeInfo().Name
+                    Dim perf = PerformanceTracker.CheckObjectForPerfEnlist(parent, "LoadChildRelations: (Item) : Type= " & childTypeName)
 
                     Dim pi = parent.GetType.GetProperty(reader.Relation.ParentsChildPropertyName)
                     Dim value = pi.GetValue(parent, Nothing)

@@ -32,14 +32,14 @@ Public Class RelationSqlBuilderDB2
         Return String.Empty
     End Function
 
-    Protected Overrides Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, prefix As String) As DbParameter
+    Protected Overrides Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, suffix As String) As DbParameter
 
         If col.PropertyInfo Is Nothing Then
             col.PropertyInfo = ObjectReflector.ObtainPropertyInfo(value, col.MappedPropertyName)
         End If
 
         Dim paramPropertyType As Type = col.PropertyInfo.PropertyType
-        ' Every parameter is named "?" and prefix is ignored, so parameters are matched by
+        ' Every parameter is named "?" and suffix is ignored, so parameters are matched by
         ' position and must be added in placeholder order.
         Dim param As DbParameter = factory.CreateParameter(command, "?", factory.PropertyTypeToDatabaseType(col))
         param.Direction = ParameterDirection.Input

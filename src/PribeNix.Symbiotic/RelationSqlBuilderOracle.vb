@@ -73,14 +73,14 @@ Public Class RelationSqlBuilderOracle
     ''' Builds an input parameter from the change-tracked value. Nothing becomes DBNull and
     ''' enums are sent as Integer.
     ''' </summary>
-    Protected Overrides Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, prefix As String) As DbParameter
+    Protected Overrides Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, suffix As String) As DbParameter
 
         If col.PropertyInfo Is Nothing Then
             col.PropertyInfo = ObjectReflector.ObtainPropertyInfo(value, col.MappedPropertyName)
         End If
 
         Dim paramPropertyType As Type = col.PropertyInfo.PropertyType
-        Dim param As DbParameter = factory.CreateParameter(command, ObtainSqlBuilder.CreateParameterName(col) & prefix, factory.PropertyTypeToDatabaseType(col))
+        Dim param As DbParameter = factory.CreateParameter(command, ObtainSqlBuilder.CreateParameterName(col) & suffix, factory.PropertyTypeToDatabaseType(col))
         param.Direction = ParameterDirection.Input
         Dim paramValue As Object = ObjectReflector.ObtainChangeTrackingPropertyValue(value, col.MappedPropertyName)
         If paramValue Is Nothing Then

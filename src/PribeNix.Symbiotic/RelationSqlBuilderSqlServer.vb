@@ -98,8 +98,8 @@ Public Class RelationSqlBuilderSqlServer
         Return sb.ToString
     End Function
 
-    Protected Overridable Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, prefix As String) As DbParameter
-        Dim param As DbParameter = factory.CreateParameter(command, ObtainSqlBuilder.CreateParameterName(col) & prefix, factory.PropertyTypeToDatabaseType(col))
+    Protected Overridable Function CreateParameter(factory As IDatabaseTypesFactory, command As DbCommand, col As DatabaseColumn, ByVal value As Object, suffix As String) As DbParameter
+        Dim param As DbParameter = factory.CreateParameter(command, ObtainSqlBuilder.CreateParameterName(col) & suffix, factory.PropertyTypeToDatabaseType(col))
         param.Direction = ParameterDirection.Input
         Dim paramValue As Object = ObjectReflector.ObtainChangeTrackingPropertyValue(value, col.MappedPropertyName)
         If paramValue Is Nothing Then

@@ -16,7 +16,7 @@ Public Class SqlBuilderPostgresSql
     ''' <param name="builder">The string builder to append to</param>
     ''' <param name="col">The column to use as the id column</param>
     ''' <remarks></remarks>
-    Protected Overridable Sub AppendIdentityColumnSelect2(ByVal builder As StringBuilder, ByVal col As DatabaseColumn)
+    Protected Overridable Sub AppendIdentityColumnSelectPostgreSql(ByVal builder As StringBuilder, ByVal col As DatabaseColumn)
         If builder Is Nothing Then
             Throw New ArgumentNullException("builder")
         End If
@@ -42,9 +42,7 @@ Public Class SqlBuilderPostgresSql
     ''' <remarks></remarks>
     Protected Overrides Function CheckIsReservedName(ByVal columnName As String) As Boolean
         ' Always False, so ObtainReservedNameSafeColumnName never adds quotes for this provider.
-        Dim r As Boolean = False
-
-        Return r
+        Return False
 
     End Function
 
@@ -101,7 +99,7 @@ Public Class SqlBuilderPostgresSql
 
         If identityColumn IsNot Nothing Then
             ' The returning clause is appended only when the mapper reports an identity column.
-            AppendIdentityColumnSelect2(result, identityColumn)
+            AppendIdentityColumnSelectPostgreSql(result, identityColumn)
         End If
 
         Return result.ToString
@@ -145,7 +143,7 @@ Public Class SqlBuilderPostgresSql
 		identityColumn = m.ObtainIdentityColumn(cols)
 
 		If identityColumn IsNot Nothing Then
-			AppendIdentityColumnSelect2(result, identityColumn)
+			AppendIdentityColumnSelectPostgreSql(result, identityColumn)
 		End If
 		Return result.ToString
 	End Function

@@ -38,7 +38,6 @@ Imports System.Text
     ''' <remarks></remarks>
 	Protected Overrides Function CheckIsReservedName(ByVal columnName As String) As Boolean
 		' Always False, so no column name is ever quoted.
-		Dim r As Boolean = False
-        Return r
+        Return False
     End Function
 End Class
