@@ -27,7 +27,7 @@ Public Class DatabaseTypesFactoryPostgreSql
     '--------------------------------------------------------------------------------
     MyBase.New()
     'Must set the mandatory database type
-    Me.DatabaseType = Symbiotic.DatabaseType.PostgreSQl
+    Me.DatabaseType = Symbiotic.DatabaseType.PostgreSql
 
   End Sub
 
@@ -58,7 +58,7 @@ Public Class DatabaseTypesFactoryPostgreSql
     'Calls : 
     'Date  : 5/14/2008
     '--------------------------------------------------------------------------------
-    Dim bCon As New NpgsqlConnection(Me.ConnectionString)
+    Dim con As New NpgsqlConnection(Me.ConnectionString)
 
     Try
       If Me.ShouldTraceSql Then
@@ -71,17 +71,17 @@ Public Class DatabaseTypesFactoryPostgreSql
       ' to 0 and then counts 1.
       m_ConnectionCount += 1
       'Open the connection
-      bCon.Open()
+      con.Open()
 
     Catch ex As Exception
       ' The original exception is kept as the inner exception, so the cause of the failed Open is
       ' still available. The connection that did not open is released first.
-      bCon.Dispose()
+      con.Dispose()
       Throw New Exception("Error creating connection. Connection Count= " & m_ConnectionCount.ToString, ex)
     End Try
     ' This is reached only after Open succeeds, so the trace lists only opened connections.
     Trace.WriteLine("Connection created: " & m_ConnectionCount.ToString)
-    Return bCon
+    Return con
 
   End Function
 
