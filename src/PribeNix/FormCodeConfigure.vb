@@ -17,14 +17,14 @@ Public Class FormCodeConfigure
         Me.Text = String.Format("Symbiotic Code Generator : Version {0}",
                           My.Application.Info.Version.ToString)
 
-        UpgradeMySetings()
+        UpgradeMySettings()
         tbOutputFolder.Text = My.Settings.OutputFolder
         tbTemplatesFolder.Text = My.Settings.TemplateFolder
 
         ' the help file is expected to be in the Documentation folder inside of the
         ' application folder ( where the exe resides)
-        m_DocsFolder = System.AppDomain.CurrentDomain.BaseDirectory
-        m_DocsFolder &= "Documentation\Symbiotic.SymbioticHelper.docx"
+        m_HelpDocumentPath = System.AppDomain.CurrentDomain.BaseDirectory
+        m_HelpDocumentPath &= "Documentation\Symbiotic.SymbioticHelper.docx"
 
 
     End Sub
@@ -32,7 +32,7 @@ Public Class FormCodeConfigure
 #End Region
 
 #Region "Methods"
-    Public Sub UpgradeMySetings()
+    Public Sub UpgradeMySettings()
         ' Settings are stored per application version. Upgrade pulls the previous version's
         ' values, and clearing MustUpgrade makes this run once per new version.
         If My.Settings.MustUpgrade Then
@@ -54,14 +54,14 @@ Public Class FormCodeConfigure
     End Sub
 
     Private Sub DisplayChangeLog()
-        Dim cl As String = System.AppDomain.CurrentDomain.BaseDirectory
-        cl &= "ReleaseNotes\ReleaseNotes.txt"
+        Dim releaseNotesPath As String = System.AppDomain.CurrentDomain.BaseDirectory
+        releaseNotesPath &= "ReleaseNotes\ReleaseNotes.txt"
         ' CurrentDeployment is only available for a network (ClickOnce) deployment, so it is
         ' checked first. The release notes open only on that deployment's first run.
         If (System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed) Then
             With System.Deployment.Application.ApplicationDeployment.CurrentDeployment
                 If (.IsFirstRun) Then
-                    System.Diagnostics.Process.Start(cl)
+                    System.Diagnostics.Process.Start(releaseNotesPath)
                 End If
             End With
         End If
@@ -184,7 +184,7 @@ Public Class FormCodeConfigure
         Dim template As TemplateInfo = CType(comboBox.SelectedItem, TemplateInfo)
         ' The table comes from the selected row, not from the edited cell. With FullRowSelect and
         ' EditOnEnter these should be the same row.
-        Dim table As ITableDefinition = ObtainSelectTable()
+        Dim table As ITableDefinition = ObtainSelectedTable()
         If table IsNot Nothing Then
             table.ObjectTemplate = template
         End If
@@ -243,7 +243,7 @@ Public Class FormCodeConfigure
         Dim template As TemplateInfo = CType(comboBox.SelectedItem, TemplateInfo)
         ' The column comes from the selected row, not from the edited cell. This relies on
         ' FullRowSelect keeping the edited row selected.
-        Dim column As IColumnDefinition = ObtainSelectColumn()
+        Dim column As IColumnDefinition = ObtainSelectedColumn()
         If column IsNot Nothing Then
             If Not column.RelationTable Is Nothing Then
                 ' This is a relationship column so the
@@ -276,7 +276,7 @@ Public Class FormCodeConfigure
     End Sub
 
 
-    Private Function ObtainSelectTable() As ITableDefinition
+    Private Function ObtainSelectedTable() As ITableDefinition
         If dgTablesViews.SelectedRows.Count = 0 Then
             Return Nothing
         End If
@@ -286,7 +286,7 @@ Public Class FormCodeConfigure
 
     End Function
 
-    Private Function ObtainSelectColumn() As IColumnDefinition
+    Private Function ObtainSelectedColumn() As IColumnDefinition
         If dgColumns.SelectedRows.Count = 0 Then
             Return Nothing
         End If
@@ -294,7 +294,7 @@ Public Class FormCodeConfigure
         Return CType(dgColumns.SelectedRows(0).DataBoundItem, IColumnDefinition)
     End Function
 
-    Private Function ObtainSelectInterface() As TemplateInfo
+    Private Function ObtainSelectedInterface() As TemplateInfo
         If dgInterfaces.SelectedRows.Count = 0 Then
             Return Nothing
         End If
@@ -321,7 +321,7 @@ Public Class FormCodeConfigure
     Private Sub CreateCode()
         Dim settings As BuildSettings = ObtainCurrentSettings()
         If settings.OutputFolder Is Nothing Then
-            ShowFolderDialog2()
+            ShowFolderDialog()
         End If
         If settings.OutputFolder Is Nothing Then
             Exit Sub
@@ -330,8 +330,8 @@ Public Class FormCodeConfigure
         If settings.AddDatabaseTypesFactory Then
             ' The source file must exist under DatabaseTypesFactories in the application folder,
             ' with the name chosen by ObtainDatabaseFactoryFileName.
-            Dim origFactoryFilePath = System.AppDomain.CurrentDomain.BaseDirectory & "DatabaseTypesFactories\" & ObtainDatabaseFactoryFileName(settings.Language, m_Database.SchemFactory.DatabaseType)
-            Dim copiedFactoryFilePath = settings.OutputFolder & "\" & ObtainDatabaseFactoryFileName(settings.Language, m_Database.SchemFactory.DatabaseType)
+            Dim origFactoryFilePath = System.AppDomain.CurrentDomain.BaseDirectory & "DatabaseTypesFactories\" & ObtainDatabaseFactoryFileName(settings.Language, m_Database.SchemaFactory.DatabaseType)
+            Dim copiedFactoryFilePath = settings.OutputFolder & "\" & ObtainDatabaseFactoryFileName(settings.Language, m_Database.SchemaFactory.DatabaseType)
             If IO.File.Exists(copiedFactoryFilePath) Then
                 Dim result As DialogResult = MessageBox.Show(copiedFactoryFilePath & vbNewLine & vbNewLine & "File already exists.", "Delete existing file?", MessageBoxButtons.YesNoCancel)
                 ' Cancel stops the whole run before any class is written. No keeps the existing
@@ -513,7 +513,7 @@ Public Class FormCodeConfigure
         Return settings
     End Function
 
-    Private Sub ShowFolderDialog2()
+    Private Sub ShowFolderDialog()
         Dim dialog As New CommonOpenFileDialog
         dialog.IsFolderPicker = True
         dialog.Title = "Select the destination for generated code"
@@ -523,7 +523,7 @@ Public Class FormCodeConfigure
         tbOutputFolder.Text = dialog.FileName
     End Sub
 
-    Private Sub ShowTemplateFolderDialog2()
+    Private Sub ShowTemplateFolderDialog()
         Dim dialog As New CommonOpenFileDialog
         dialog.IsFolderPicker = True
         dialog.Title = "Select the destination for the template files"
@@ -625,7 +625,7 @@ Public Class FormCodeConfigure
     End Sub
 
     Private Sub dgTablesViews_SelectionChanged(sender As Object, e As EventArgs) Handles dgTablesViews.SelectionChanged
-        Dim table As ITableDefinition = ObtainSelectTable()
+        Dim table As ITableDefinition = ObtainSelectedTable()
         If table IsNot Nothing Then
             ' Each selection binds a new sorted list, so sorting the columns grid does not reorder
             ' table.Columns.
@@ -684,7 +684,7 @@ Public Class FormCodeConfigure
     End Sub
 
     Private Sub cbIncludeAllColumns_CheckedChanged(sender As Object, e As EventArgs) Handles cbIncludeAllColumns.CheckedChanged
-        Dim table As ITableDefinition = ObtainSelectTable()
+        Dim table As ITableDefinition = ObtainSelectedTable()
         If Not table Is Nothing Then
             m_Database.IncludeAllColumns(cbIncludeAllColumns.Checked, table)
             dgColumns.Refresh()
@@ -701,13 +701,13 @@ Public Class FormCodeConfigure
     End Sub
 
     Private Sub btnFolderDialog_Click(sender As Object, e As EventArgs) Handles btnFolderDialog.Click
-        ShowFolderDialog2()
+        ShowFolderDialog()
 
     End Sub
 
     Private Sub btnAdd_Click(sender As Object, e As EventArgs) Handles btnAdd.Click
         If Not cmbInterfaces.SelectedItem Is Nothing Then
-            Dim table As ITableDefinition = ObtainSelectTable()
+            Dim table As ITableDefinition = ObtainSelectedTable()
             If table IsNot Nothing Then
                 Dim infTemplate As TemplateInfo = CType(cmbInterfaces.SelectedItem, TemplateInfo)
                 ' A table holds each interface template at most once.
@@ -730,9 +730,9 @@ Public Class FormCodeConfigure
     End Sub
 
     Private Sub btnRemove_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
-        Dim inf As TemplateInfo = ObtainSelectInterface()
+        Dim inf As TemplateInfo = ObtainSelectedInterface()
         If inf IsNot Nothing Then
-            Dim table As ITableDefinition = ObtainSelectTable()
+            Dim table As ITableDefinition = ObtainSelectedTable()
             If Not table Is Nothing Then
                 table.ImplementsTemplates.Remove(inf)
                 dgInterfaces.DataSource = Nothing
@@ -755,7 +755,7 @@ Public Class FormCodeConfigure
             Me.rbVB.Checked = False
             m_Initializing = False
         Else
-            CheckEnampleButtons()
+            CheckEnableButtons()
             Me.cmbDefaultProprtyTemplate.SelectedItem = m_Database.ObtainDefaultTemplateProperty(Language.VisualBasic)
 
             ' Both branches replace the whole box, so any imports typed earlier are lost when the
@@ -777,7 +777,7 @@ Public Class FormCodeConfigure
             Me.rbCS.Checked = False
             m_Initializing = False
         Else
-            CheckEnampleButtons()
+            CheckEnableButtons()
             Me.cmbDefaultProprtyTemplate.SelectedItem = m_Database.ObtainDefaultTemplateProperty(Language.CSharp)
             ' Both branches replace the whole box, so any imports typed earlier are lost when the
             ' language changes.
@@ -810,7 +810,7 @@ Public Class FormCodeConfigure
         My.Settings.Save()
     End Sub
 
-    Private Sub CheckEnampleButtons()
+    Private Sub CheckEnableButtons()
         If rbCS.Checked = True Or rbVB.Checked = True Then
             btnInitDefaultCodeTemplates.Enabled = True
             btnInitDefaultPropertyTypes.Enabled = True
@@ -877,10 +877,10 @@ Public Class FormCodeConfigure
     ''' </summary>
     Public Shared Function ObtainDataTypeMappings() As List(Of DataTypeMapSetting)
         Dim mapSettings As List(Of DataTypeMapSetting) = FormCodeConfigure.ObtainDataTypeMappingsCS()
-        Dim collection As List(Of DataTypeMapSetting) = FormCodeConfigure.ObtainDataTypeMappingsVB()
+        Dim mappingsVB As List(Of DataTypeMapSetting) = FormCodeConfigure.ObtainDataTypeMappingsVB()
 
         ' Add both collections to the list.
-        mapSettings.AddRange(collection)
+        mapSettings.AddRange(mappingsVB)
         Return mapSettings
     End Function
 
@@ -889,92 +889,52 @@ Public Class FormCodeConfigure
 
         ' Each key string doubles as the My.Settings property name that SaveDataTypeMappings
         ' writes back to, so a key and its setting must be renamed together.
-        Dim setting As DataTypeMapSetting = New DataTypeMapSetting("AnsiStringFixedLength_cs", My.Settings.AnsiStringFixedLength_cs)
-        settingsCS.Add(setting)
-        Dim setting2 As DataTypeMapSetting = New DataTypeMapSetting("AnsiString_cs", My.Settings.AnsiString_cs)
-        settingsCS.Add(setting2)
-        Dim setting3 As DataTypeMapSetting = New DataTypeMapSetting("Binary_cs", My.Settings.Binary_cs)
-        settingsCS.Add(setting3)
-        Dim setting4 As DataTypeMapSetting = New DataTypeMapSetting("Boolean_cs", My.Settings.Boolean_cs)
-        settingsCS.Add(setting4)
-        Dim setting5 As DataTypeMapSetting = New DataTypeMapSetting("Byte_cs", My.Settings.Byte_cs)
-        settingsCS.Add(setting5)
-        Dim setting6 As DataTypeMapSetting = New DataTypeMapSetting("Currency_cs", My.Settings.Currency_cs)
-        settingsCS.Add(setting6)
-        Dim setting7 As DataTypeMapSetting = New DataTypeMapSetting("DateTime2_cs", My.Settings.DateTime2_cs)
-        settingsCS.Add(setting7)
-        Dim setting8 As DataTypeMapSetting = New DataTypeMapSetting("DateTimeOffset_cs", My.Settings.DateTimeOffset_cs)
-        settingsCS.Add(setting8)
-        Dim setting9 As DataTypeMapSetting = New DataTypeMapSetting("DateTime_cs", My.Settings.DateTime_cs)
-        settingsCS.Add(setting9)
-        Dim setting10 As DataTypeMapSetting = New DataTypeMapSetting("Date_cs", My.Settings.Date_cs)
-        settingsCS.Add(setting10)
-        Dim setting11 As DataTypeMapSetting = New DataTypeMapSetting("Decimal_cs", My.Settings.Decimal_cs)
-        settingsCS.Add(setting11)
-        Dim setting12 As DataTypeMapSetting = New DataTypeMapSetting("Double_cs", My.Settings.Double_cs)
-        settingsCS.Add(setting12)
-        Dim setting13 As DataTypeMapSetting = New DataTypeMapSetting("Guid_cs", My.Settings.Guid_cs)
-        settingsCS.Add(setting13)
-        Dim setting14 As DataTypeMapSetting = New DataTypeMapSetting("Int16_cs", My.Settings.Int16_cs)
-        settingsCS.Add(setting14)
-        Dim setting15 As DataTypeMapSetting = New DataTypeMapSetting("Int32_cs", My.Settings.Int32_cs)
-        settingsCS.Add(setting15)
-        Dim setting16 As DataTypeMapSetting = New DataTypeMapSetting("Int64_cs", My.Settings.Int64_cs)
-        settingsCS.Add(setting16)
-        Dim setting17 As DataTypeMapSetting = New DataTypeMapSetting("Single_cs", My.Settings.Single_cs)
-        settingsCS.Add(setting17)
-        Dim setting18 As DataTypeMapSetting = New DataTypeMapSetting("String_cs", My.Settings.String_cs)
-        settingsCS.Add(setting18)
-        Dim setting19 As DataTypeMapSetting = New DataTypeMapSetting("StringFixedLength_cs", My.Settings.StringFixedLength_cs)
-        settingsCS.Add(setting19)
-        Dim setting20 As DataTypeMapSetting = New DataTypeMapSetting("Time_cs", My.Settings.Time_cs)
-        settingsCS.Add(setting20)
+        settingsCS.Add(New DataTypeMapSetting("AnsiStringFixedLength_cs", My.Settings.AnsiStringFixedLength_cs))
+        settingsCS.Add(New DataTypeMapSetting("AnsiString_cs", My.Settings.AnsiString_cs))
+        settingsCS.Add(New DataTypeMapSetting("Binary_cs", My.Settings.Binary_cs))
+        settingsCS.Add(New DataTypeMapSetting("Boolean_cs", My.Settings.Boolean_cs))
+        settingsCS.Add(New DataTypeMapSetting("Byte_cs", My.Settings.Byte_cs))
+        settingsCS.Add(New DataTypeMapSetting("Currency_cs", My.Settings.Currency_cs))
+        settingsCS.Add(New DataTypeMapSetting("DateTime2_cs", My.Settings.DateTime2_cs))
+        settingsCS.Add(New DataTypeMapSetting("DateTimeOffset_cs", My.Settings.DateTimeOffset_cs))
+        settingsCS.Add(New DataTypeMapSetting("DateTime_cs", My.Settings.DateTime_cs))
+        settingsCS.Add(New DataTypeMapSetting("Date_cs", My.Settings.Date_cs))
+        settingsCS.Add(New DataTypeMapSetting("Decimal_cs", My.Settings.Decimal_cs))
+        settingsCS.Add(New DataTypeMapSetting("Double_cs", My.Settings.Double_cs))
+        settingsCS.Add(New DataTypeMapSetting("Guid_cs", My.Settings.Guid_cs))
+        settingsCS.Add(New DataTypeMapSetting("Int16_cs", My.Settings.Int16_cs))
+        settingsCS.Add(New DataTypeMapSetting("Int32_cs", My.Settings.Int32_cs))
+        settingsCS.Add(New DataTypeMapSetting("Int64_cs", My.Settings.Int64_cs))
+        settingsCS.Add(New DataTypeMapSetting("Single_cs", My.Settings.Single_cs))
+        settingsCS.Add(New DataTypeMapSetting("String_cs", My.Settings.String_cs))
+        settingsCS.Add(New DataTypeMapSetting("StringFixedLength_cs", My.Settings.StringFixedLength_cs))
+        settingsCS.Add(New DataTypeMapSetting("Time_cs", My.Settings.Time_cs))
         Return settingsCS
     End Function
 
     Public Shared Function ObtainDataTypeMappingsVB() As List(Of DataTypeMapSetting)
         Dim settingsVB As New List(Of DataTypeMapSetting)
 
-        Dim setting As DataTypeMapSetting = New DataTypeMapSetting("AnsiStringFixedLength_vb", My.Settings.AnsiStringFixedLength_vb)
-        settingsVB.Add(setting)
-        Dim setting2 As DataTypeMapSetting = New DataTypeMapSetting("AnsiString_vb", My.Settings.AnsiString_vb)
-        settingsVB.Add(setting2)
-        Dim setting3 As DataTypeMapSetting = New DataTypeMapSetting("Binary_vb", My.Settings.Binary_vb)
-        settingsVB.Add(setting3)
-        Dim setting4 As DataTypeMapSetting = New DataTypeMapSetting("Boolean_vb", My.Settings.Boolean_vb)
-        settingsVB.Add(setting4)
-        Dim setting5 As DataTypeMapSetting = New DataTypeMapSetting("Byte_vb", My.Settings.Byte_vb)
-        settingsVB.Add(setting5)
-        Dim setting6 As DataTypeMapSetting = New DataTypeMapSetting("Currency_vb", My.Settings.Currency_vb)
-        settingsVB.Add(setting6)
-        Dim setting7 As DataTypeMapSetting = New DataTypeMapSetting("DateTime2_vb", My.Settings.DateTime2_vb)
-        settingsVB.Add(setting7)
-        Dim setting8 As DataTypeMapSetting = New DataTypeMapSetting("DateTimeOffset_vb", My.Settings.DateTimeOffset_vb)
-        settingsVB.Add(setting8)
-        Dim setting9 As DataTypeMapSetting = New DataTypeMapSetting("DateTime_vb", My.Settings.DateTime_vb)
-        settingsVB.Add(setting9)
-        Dim setting10 As DataTypeMapSetting = New DataTypeMapSetting("Date_vb", My.Settings.Date_vb)
-        settingsVB.Add(setting10)
-        Dim setting11 As DataTypeMapSetting = New DataTypeMapSetting("Decimal_vb", My.Settings.Decimal_vb)
-        settingsVB.Add(setting11)
-        Dim setting12 As DataTypeMapSetting = New DataTypeMapSetting("Double_vb", My.Settings.Double_vb)
-        settingsVB.Add(setting12)
-        Dim setting13 As DataTypeMapSetting = New DataTypeMapSetting("Guid_vb", My.Settings.Guid_vb)
-        settingsVB.Add(setting13)
-        Dim setting14 As DataTypeMapSetting = New DataTypeMapSetting("Int16_vb", My.Settings.Int16_vb)
-        settingsVB.Add(setting14)
-        Dim setting15 As DataTypeMapSetting = New DataTypeMapSetting("Int32_vb", My.Settings.Int32_vb)
-        settingsVB.Add(setting15)
-        Dim setting16 As DataTypeMapSetting = New DataTypeMapSetting("Int64_vb", My.Settings.Int64_vb)
-        settingsVB.Add(setting16)
-        Dim setting17 As DataTypeMapSetting = New DataTypeMapSetting("Single_vb", My.Settings.Single_vb)
-        settingsVB.Add(setting17)
-        Dim setting18 As DataTypeMapSetting = New DataTypeMapSetting("String_vb", My.Settings.String_vb)
-        settingsVB.Add(setting18)
-        Dim setting19 As DataTypeMapSetting = New DataTypeMapSetting("StringFixedLength_vb", My.Settings.StringFixedLength_vb)
-        settingsVB.Add(setting19)
-        Dim setting20 As DataTypeMapSetting = New DataTypeMapSetting("Time_vb", My.Settings.Time_vb)
-        settingsVB.Add(setting20)
+        settingsVB.Add(New DataTypeMapSetting("AnsiStringFixedLength_vb", My.Settings.AnsiStringFixedLength_vb))
+        settingsVB.Add(New DataTypeMapSetting("AnsiString_vb", My.Settings.AnsiString_vb))
+        settingsVB.Add(New DataTypeMapSetting("Binary_vb", My.Settings.Binary_vb))
+        settingsVB.Add(New DataTypeMapSetting("Boolean_vb", My.Settings.Boolean_vb))
+        settingsVB.Add(New DataTypeMapSetting("Byte_vb", My.Settings.Byte_vb))
+        settingsVB.Add(New DataTypeMapSetting("Currency_vb", My.Settings.Currency_vb))
+        settingsVB.Add(New DataTypeMapSetting("DateTime2_vb", My.Settings.DateTime2_vb))
+        settingsVB.Add(New DataTypeMapSetting("DateTimeOffset_vb", My.Settings.DateTimeOffset_vb))
+        settingsVB.Add(New DataTypeMapSetting("DateTime_vb", My.Settings.DateTime_vb))
+        settingsVB.Add(New DataTypeMapSetting("Date_vb", My.Settings.Date_vb))
+        settingsVB.Add(New DataTypeMapSetting("Decimal_vb", My.Settings.Decimal_vb))
+        settingsVB.Add(New DataTypeMapSetting("Double_vb", My.Settings.Double_vb))
+        settingsVB.Add(New DataTypeMapSetting("Guid_vb", My.Settings.Guid_vb))
+        settingsVB.Add(New DataTypeMapSetting("Int16_vb", My.Settings.Int16_vb))
+        settingsVB.Add(New DataTypeMapSetting("Int32_vb", My.Settings.Int32_vb))
+        settingsVB.Add(New DataTypeMapSetting("Int64_vb", My.Settings.Int64_vb))
+        settingsVB.Add(New DataTypeMapSetting("Single_vb", My.Settings.Single_vb))
+        settingsVB.Add(New DataTypeMapSetting("String_vb", My.Settings.String_vb))
+        settingsVB.Add(New DataTypeMapSetting("StringFixedLength_vb", My.Settings.StringFixedLength_vb))
+        settingsVB.Add(New DataTypeMapSetting("Time_vb", My.Settings.Time_vb))
         Return settingsVB
     End Function
 
@@ -999,16 +959,16 @@ Public Class FormCodeConfigure
     End Sub
 
     Private Sub btnTemplatesFolderDialog_Click(sender As Object, e As EventArgs) Handles btnTemplatesFolderDialog.Click
-        ShowTemplateFolderDialog2()
+        ShowTemplateFolderDialog()
     End Sub
 
 #End Region
-    Private m_DocsFolder As String
+    Private m_HelpDocumentPath As String
     Private Sub tsbHelp_Click(sender As Object, e As EventArgs) Handles tsbHelp.Click
-        ' m_DocsFolder holds the full path of the help document set in Load. Process.Start opens
+        ' m_HelpDocumentPath holds the full path of the help document set in Load. Process.Start opens
         ' it with the program associated with its file type.
-        If m_DocsFolder.Trim.Length > 0 Then
-            System.Diagnostics.Process.Start(m_DocsFolder)
+        If m_HelpDocumentPath.Trim.Length > 0 Then
+            System.Diagnostics.Process.Start(m_HelpDocumentPath)
         End If
     End Sub
 End Class

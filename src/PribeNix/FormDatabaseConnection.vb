@@ -6,9 +6,9 @@ Public Class FormDatabaseConnection
     Private m_schemas As IList(Of ISchemaFactory)
     Private m_Connections As IList(Of String)
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormDatabaseConnection_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Both lists must be loaded before the combo boxes are bound below.
-        ObtainSchemAdapters()
+        ObtainSchemaAdapters()
         ObtainConnections()
         ' An array binds by its element type, ISchemaFactory; Mono reads a list's display property
         ' from its first item's class, which fails on the other providers' classes.
@@ -24,7 +24,7 @@ Public Class FormDatabaseConnection
         m_Connections = PribeNix.SymbioticClassBuilder.DatabaseDefinition.LoadConnections(dropdownSource)
     End Sub
 
-    Private Sub ObtainSchemAdapters()
+    Private Sub ObtainSchemaAdapters()
         ' Providers are searched in the DataProviders folder under the program's base directory. A
         ' missing folder makes Directory.GetFileSystemEntries throw. The path is joined without a backslash:
         ' Mono finds a driver's own .config (SQLite's native library map) only beside a real path.

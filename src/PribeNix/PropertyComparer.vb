@@ -11,10 +11,10 @@ Public Class PropertyComparer(Of T)
         _direction = direction
     End Sub
 
-    Public Overrides Function Compare(xWord As T, yWord As T) As Integer
+    Public Overrides Function Compare(x As T, y As T) As Integer
         ' The property is found by name on each item's runtime type, not on T.
-        Dim xValue As Object = GetPropertyValue(xWord, _property.Name)
-        Dim yValue As Object = GetPropertyValue(yWord, _property.Name)
+        Dim xValue As Object = GetPropertyValue(x, _property.Name)
+        Dim yValue As Object = GetPropertyValue(y, _property.Name)
 
         If _direction = ListSortDirection.Ascending Then
             Return CompareAscending(xValue, yValue)
@@ -23,8 +23,8 @@ Public Class PropertyComparer(Of T)
         End If
     End Function
 
-    Public Overloads Function Equals(xWord As T, yWord As T) As Boolean
-        Return xWord.Equals(yWord)
+    Public Overloads Function Equals(x As T, y As T) As Boolean
+        Return x.Equals(y)
     End Function
 
     Public Overloads Function GetHashCode(obj As T) As Integer

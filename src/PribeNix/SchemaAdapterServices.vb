@@ -38,7 +38,7 @@ Public Class SchemaAdapterServices
                                        adapters As Collections.ObjectModel.Collection(Of IAdapterItem))
 
         Dim types As Type() = Nothing
-        Dim theInterface As Type
+        Dim candidateType As Type
         Dim adapter As IAdapterItem
 
         Try
@@ -51,24 +51,24 @@ Public Class SchemaAdapterServices
         End Try
 
         If (types IsNot Nothing) Then
-            For Each theInterface In types
-                If (theInterface Is Nothing) Then
+            For Each candidateType In types
+                If (candidateType Is Nothing) Then
                     Continue For
                 End If
 
-                If (Not theInterface.IsPublic) Then
+                If (Not candidateType.IsPublic) Then
                     Continue For
                 End If
 
                 'We don't want nested classes and
                 'we don't want abstract classes
-                If (((theInterface.Attributes And TypeAttributes.Abstract) <> TypeAttributes.Abstract) _
-                    AndAlso (Not theInterface.GetInterface(interfaceName, True) Is Nothing)) Then
+                If (((candidateType.Attributes And TypeAttributes.Abstract) <> TypeAttributes.Abstract) _
+                    AndAlso (Not candidateType.GetInterface(interfaceName, True) Is Nothing)) Then
                     ' Reached only for public, non-abstract types that implement the named
                     ' interface, matched by name ignoring case.
                     adapter = New AdapterItem
                     adapter.AssemblyPath = objDLL.Location
-                    adapter.ClassName = theInterface.FullName
+                    adapter.ClassName = candidateType.FullName
                     adapters.Add(adapter)
                 End If
             Next

@@ -26,10 +26,10 @@ Namespace SymbioticClassBuilder
       ' ReadAllText throws if the template file named by the definition does not exist.
       Dim result As String = System.IO.File.ReadAllText(tableDefinition.ObjectTemplate.FileName)
 
-      Dim temp = result.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
+      Dim templateLines = result.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
       ' The first line of the class template is never output. Every occurrence of that line's text
       ' is removed, but the line break after it stays.
-      result = result.Replace(temp(0), String.Empty)
+      result = result.Replace(templateLines(0), String.Empty)
 
       If settings.MakeClassesPartial Then
         result = result.Replace("[IsPartial]", ObtainPartial(settings))
@@ -85,18 +85,18 @@ Namespace SymbioticClassBuilder
           End If
 
           Dim propertyTemplate = (System.IO.File.ReadAllText(columnDefinition.Template.FileName))
-          Dim temp2 = propertyTemplate.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
+          Dim propertyTemplateLines = propertyTemplate.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
 
           ' The attributes are built before the tags are replaced, because building them can
           ' change IsIdentityColumn.
-          Dim propertyAttributes = BuildPropertyAttributes(columnDefinition, tableDefinition, settings, databasedef.SchemFactory.DatabaseType)
+          Dim propertyAttributes = BuildPropertyAttributes(columnDefinition, tableDefinition, settings, databasedef.SchemaFactory.DatabaseType)
 
-          Dim pPrivateMember = ReplacePropertyPrivateMemberTags(temp2(1), columnDefinition)
+          Dim privateMember = ReplacePropertyPrivateMemberTags(propertyTemplateLines(1), columnDefinition)
           ' Private members get a four-space indent here. Property bodies are appended exactly as
           ' the template gives them.
-          privatePropertyMembers.AppendLine(m_TabString + pPrivateMember)
+          privatePropertyMembers.AppendLine(m_TabString + privateMember)
 
-          propertyTemplate = ReplacePropertyTags(String.Join(System.Environment.NewLine, temp2.Skip(2)), columnDefinition)
+          propertyTemplate = ReplacePropertyTags(String.Join(System.Environment.NewLine, propertyTemplateLines.Skip(2)), columnDefinition)
 
           propertyTemplate = propertyTemplate.Replace("[PropertyAttributes]", propertyAttributes.ToString)
 
@@ -105,11 +105,9 @@ Namespace SymbioticClassBuilder
         End If
       Next
 
-      Dim pPropertyMembers = privatePropertyMembers.ToString
-      result = result.Replace("[PrivatePropertyMembers]", pPropertyMembers)
+      result = result.Replace("[PrivatePropertyMembers]", privatePropertyMembers.ToString)
 
-      Dim pProperties = publicProperties.ToString
-      result = result.Replace("[PublicProperties]", pProperties)
+      result = result.Replace("[PublicProperties]", publicProperties.ToString)
 
       ' This uses the same condition as the namespace opening, so the begin and end are always
       ' emitted together.
@@ -382,10 +380,10 @@ Namespace SymbioticClassBuilder
       For index = 0 To value.ImplementsTemplates.Count - 1
         Dim item = value.ImplementsTemplates(index)
         Dim fullText = System.IO.File.ReadAllText(item.FileName)
-        Dim temp = fullText.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
+        Dim itemLines = fullText.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
         ' As with the other templates, the first line of an implements template is a header and is
         ' dropped.
-        Dim itemTemplate = String.Join(System.Environment.NewLine, temp.Skip(1))
+        Dim itemTemplate = String.Join(System.Environment.NewLine, itemLines.Skip(1))
         builder.Append(itemTemplate)
       Next
       Dim implements_code = builder.ToString

@@ -127,7 +127,7 @@ Public Class DatabaseDefinition
         End Set
     End Property
 
-    Public ReadOnly Property SchemFactory As ISchemaFactory
+    Public ReadOnly Property SchemaFactory As ISchemaFactory
         Get
             Return m_SchemaFactory
         End Get
@@ -220,16 +220,16 @@ Public Class DatabaseDefinition
                 Else
                     status.UpdateStatus("Building relations for table: " + rel.ParentTableName)
                     Dim col As IColumnDefinition = BuildColumn(rel)
-                    Dim t2 As ITableDefinition = FindTable(tables, rel.ParentTableName)
-                    Dim iCount As Integer
-                    If t2 IsNot Nothing Then iCount = CountPrimaryKeys(t2)
+                    Dim parentTable As ITableDefinition = FindTable(tables, rel.ParentTableName)
+                    Dim parentKeyCount As Integer
+                    If parentTable IsNot Nothing Then parentKeyCount = CountPrimaryKeys(parentTable)
                     ' More than one primary key column on the parent table means a composite key,
                     ' and the relation becomes IdentityOneToMany. Its child column is the first
                     ' other key column; for example, keys (OrderId, LineNo) with parent column
                     ' OrderId give LineNo.
-                    If iCount > 1 Then
+                    If parentKeyCount > 1 Then
                         col.RelationshipType = RelationshipType.IdentityOneToMany
-                        col.RelationChildColumnName = FindChilRelationColumn(t2, rel.ParentTableName, rel.RelationParentColumnName)
+                        col.RelationChildColumnName = FindChildRelationColumn(parentTable, rel.ParentTableName, rel.RelationParentColumnName)
                     Else
                         col.RelationshipType = RelationshipType.OneToOne
                     End If
@@ -256,7 +256,7 @@ Public Class DatabaseDefinition
         Return col
     End Function
 
-    Private Shared Function FindChilRelationColumn(table As ITableDefinition, ParentTableName As String, parentName As String) As String
+    Private Shared Function FindChildRelationColumn(table As ITableDefinition, ParentTableName As String, parentName As String) As String
         For Each col As IColumnDefinition In table.Columns
             If col.IsPrimaryKey AndAlso col.ColumnName <> parentName Then
                 Return col.ColumnName
@@ -354,7 +354,7 @@ Public Class DatabaseDefinition
         End Get
     End Property
 
-    Public Sub SetDefaultNames(databse As DatabaseType)
+    Public Sub SetDefaultNames(database As DatabaseType)
         For index = 0 To m_Tables.Count - 1
             Dim table As ITableDefinition = m_Tables(index)
             table.ObjectName = FixWordCase(table.Name)
@@ -473,13 +473,13 @@ Public Class DatabaseDefinition
     Private Shared Function ConvertDatabaseTypeToDotNetType(datatype As DbType, language As Language, mappings As IList(Of DataTypeMapSetting)) As String
         For index = 0 To mappings.Count - 1
             Dim map As DataTypeMapSetting = mappings(index)
-            Dim qry As String = datatype.ToString.ToLower()
+            Dim lookupKey As String = datatype.ToString.ToLower()
             If language = Symbiotic.Language.CSharp Then
-                qry += "_cs"
+                lookupKey += "_cs"
             Else
-                qry += "_vb"
+                lookupKey += "_vb"
             End If
-            If qry = map.DatabaseType.ToLower() Then
+            If lookupKey = map.DatabaseType.ToLower() Then
                 Return map.DotNetType
             End If
         Next
