@@ -1,8 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Data
 Imports System.Text
-Imports PribeNix.Symbiotic.Constants
-Imports PribeNix.Symbiotic.Attributes
+Imports PribeNix.Symbiotic
 
 Public Class SchemaFactoryOracle
     Implements ISchemaFactory
@@ -38,11 +37,11 @@ Public Class SchemaFactoryOracle
         Dim loader As IObjectLoader = m_DBTypesFactory.CreateObjectLoader
         ' The query returns id 0 for every object, so each table and view gets Id 0. Views are
         ' loaded as TableDefinition too.
-        Dim tablesAsec As IList(Of TableDefinition) = loader.ObtainItems(Of TableDefinition)(m_DBTypesFactory, tableSqlQuery)
+        Dim loadedTables As IList(Of TableDefinition) = loader.ObtainItems(Of TableDefinition)(m_DBTypesFactory, tableSqlQuery)
 
         Dim tableColumnLoadQueries As IList(Of ISqlQuery) = New List(Of ISqlQuery)
-        For i As Integer = 0 To tablesAsec.Count - 1
-            Dim table As ITableDefinition = tablesAsec(i)
+        For i As Integer = 0 To loadedTables.Count - 1
+            Dim table As ITableDefinition = loadedTables(i)
             ' One column query per table, so the tables can be loaded in parallel. Keep this
             ' SQL in step with the copy in ObtainColumns.
             Dim columnSqlQuery As SqlQuerySimple = m_DBTypesFactory.CreateSqlQuery("SELECT v.TABLE_NAME, v.COLUMN_NAME name,decode( v.data_precision,null, -1,v.data_precision) data_precision,decode(v.data_scale,null,-1,v.data_scale) data_scale, v.data_type user_type_id, v.column_id ," & _
@@ -63,11 +62,11 @@ Public Class SchemaFactoryOracle
         Next
 
         ' Results come back in the same order as tableColumnLoadQueries, so entry i belongs to
-        ' tablesAsec(i). The loop below depends on that pairing.
+        ' loadedTables(i). The loop below depends on that pairing.
         Dim tableColumnItemList As IList(Of IList) = loader.ParallelLoadItems(tableColumnLoadQueries)
 
-        For i As Integer = 0 To tablesAsec.Count - 1
-            Dim table As TableDefinition = tablesAsec(i)
+        For i As Integer = 0 To loadedTables.Count - 1
+            Dim table As TableDefinition = loadedTables(i)
             Dim columns As New List(Of IColumnDefinition)
             ' This cast only works because ReturnType was set to ColumnDefinition for each
             ' query. Without it, an InvalidCastException is thrown here.
@@ -78,7 +77,7 @@ Public Class SchemaFactoryOracle
         ' IList(Of TableDefinition) cannot be returned as IList(Of ITableDefinition) because
         ' generic lists are invariant, so the items are copied.
         Dim tables As New List(Of ITableDefinition)
-        tables.AddRange(tablesAsec)
+        tables.AddRange(loadedTables)
 
         Return tables
 
@@ -101,11 +100,11 @@ Public Class SchemaFactoryOracle
         sqlQueryColumn.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "tablenm", table.Name)
         sqlQueryColumn.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "own", "SYSTEM")
         Dim loader As IObjectLoader = m_DBTypesFactory.CreateObjectLoader
-        Dim columnAsec As IList(Of ColumnDefinition) = loader.ObtainItems(Of ColumnDefinition)(m_DBTypesFactory, sqlQueryColumn)
+        Dim loadedColumns As IList(Of ColumnDefinition) = loader.ObtainItems(Of ColumnDefinition)(m_DBTypesFactory, sqlQueryColumn)
 
         ' The items are copied to change the element type to the interface.
         Dim columns As New List(Of IColumnDefinition)
-        columns.AddRange(columnAsec)
+        columns.AddRange(loadedColumns)
         Return columns
 
     End Function
@@ -127,10 +126,10 @@ Public Class SchemaFactoryOracle
         Dim sqlQueryFKeys As ISqlQuery = m_DBTypesFactory.CreateSqlQuery(sfkQuery, "SchemaFactoryOracle.ObtainForeignKeys")
         sqlQueryFKeys.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "r", "R")
         Dim loader As IObjectLoader = m_DBTypesFactory.CreateObjectLoader
-        Dim fkeysAsec As IList(Of ForeignKeyDefinition) = loader.ObtainItems(Of ForeignKeyDefinition)(m_DBTypesFactory, sqlQueryFKeys)
+        Dim loadedForeignKeys As IList(Of ForeignKeyDefinition) = loader.ObtainItems(Of ForeignKeyDefinition)(m_DBTypesFactory, sqlQueryFKeys)
 
         Dim fkeys As New List(Of IForeignKeyDefinition)
-        fkeys.AddRange(fkeysAsec)
+        fkeys.AddRange(loadedForeignKeys)
 
         Return fkeys
 
