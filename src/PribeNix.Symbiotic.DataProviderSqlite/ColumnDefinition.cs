@@ -58,31 +58,31 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
             }
             set
             {
-                string mType = (value).ToLower();
-                if (mType.StartsWith("nvarchar"))
+                string typeName = value.ToLower();
+                if (typeName.StartsWith("nvarchar"))
                 {
                     m_DataType = System.Data.DbType.String;
                 }
-                else if (mType.StartsWith("varchar"))
+                else if (typeName.StartsWith("varchar"))
                 {
                     m_DataType = System.Data.DbType.String;
                 }
-                else if (mType.StartsWith("char"))
+                else if (typeName.StartsWith("char"))
                 {
                     m_DataType = System.Data.DbType.String;
                 }
-                else if (mType.StartsWith("text"))
+                else if (typeName.StartsWith("text"))
                 {
                     m_DataType = System.Data.DbType.String;
                 }
-                else if (mType.StartsWith("guid"))
+                else if (typeName.StartsWith("guid"))
                 {
                     m_DataType = System.Data.DbType.Guid;
                 }
                 else
                 {
                     // A declared size, as in decimal(10,2), is not part of the type's name.
-                    switch (mType.Split('(')[0].Trim())
+                    switch (typeName.Split('(')[0].Trim())
                     {
                         case "integer":
                             m_DataType = System.Data.DbType.Int32;
@@ -142,7 +142,7 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
                             m_DataType = System.Data.DbType.Decimal;
                             break;
                         default:
-                            throw new ArgumentException("Unknow database type: " + mType);                        
+                            throw new ArgumentException("Unknow database type: " + typeName);                        
                     }
                 }
             }

@@ -27,21 +27,21 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
         /// <returns></returns>
         public IList<ITableDefinition> ObtainTables()
         {
-            ISqlQuery mQuery;
-            mQuery = m_DBTypesFactory.CreateSqlQuery(@"SELECT * FROM sqlite_master WHERE type = @table", "SchemaFactorySqlite.ObtainTables");
-            mQuery.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "table", "table");
+            ISqlQuery query;
+            query = m_DBTypesFactory.CreateSqlQuery(@"SELECT * FROM sqlite_master WHERE type = @table", "SchemaFactorySqlite.ObtainTables");
+            query.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "table", "table");
 
-            IList<TableDefinition> ret = m_DBTypesFactory.CreateObjectLoader().ObtainItems<TableDefinition>(this.m_DBTypesFactory, mQuery);            
-            for (int i = 0; i <= ret.Count - 1;i++)
+            IList<TableDefinition> tables = m_DBTypesFactory.CreateObjectLoader().ObtainItems<TableDefinition>(this.m_DBTypesFactory, query);            
+            for (int i = 0; i <= tables.Count - 1;i++)
             {
-                ITableDefinition table = ret[i];
+                ITableDefinition table = tables[i];
                 IList<IColumnDefinition> columns = this.ObtainColumns(table);
                 table.Columns = columns;
             }
 
-            List<ITableDefinition> ret2 = new List<ITableDefinition>();
-            ret2.AddRange(ret);
-            return ret2;
+            List<ITableDefinition> result = new List<ITableDefinition>();
+            result.AddRange(tables);
+            return result;
         }
 
         /// <summary>
@@ -51,14 +51,14 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
         /// <returns></returns>
         public IList<IColumnDefinition> ObtainColumns(ITableDefinition table)
         {
-            ISqlQuery mQuery;
-            mQuery = m_DBTypesFactory.CreateSqlQuery(" PRAGMA table_info(\"" + (table.Name ?? string.Empty).Replace("\"", "\"\"") + "\")", "SchemaFactorySqlite.ObtainColumns");
+            ISqlQuery query;
+            query = m_DBTypesFactory.CreateSqlQuery(" PRAGMA table_info(\"" + (table.Name ?? string.Empty).Replace("\"", "\"\"") + "\")", "SchemaFactorySqlite.ObtainColumns");
             
-            IList<ColumnDefinition> ret = m_DBTypesFactory.CreateObjectLoader().ObtainItems<ColumnDefinition>(this.m_DBTypesFactory, mQuery);                        
+            IList<ColumnDefinition> columns = m_DBTypesFactory.CreateObjectLoader().ObtainItems<ColumnDefinition>(this.m_DBTypesFactory, query);                        
 
-            List<IColumnDefinition> ret2 = new List<IColumnDefinition>();
-            ret2.AddRange(ret);
-            return ret2;
+            List<IColumnDefinition> result = new List<IColumnDefinition>();
+            result.AddRange(columns);
+            return result;
         }
 
         /// <summary>
@@ -67,12 +67,12 @@ namespace PribeNix.Symbiotic.DataProviderSqlite
         /// <returns></returns>
         public IList<IForeignKeyDefinition> ObtainForeignKeys()
         {
-            IList<ForeignKeyDefinition> ret = new List<ForeignKeyDefinition>();
+            IList<ForeignKeyDefinition> foreignKeys = new List<ForeignKeyDefinition>();
 
-            List<IForeignKeyDefinition> ret2 = new List<IForeignKeyDefinition>();
-            ret2.AddRange(ret);
+            List<IForeignKeyDefinition> result = new List<IForeignKeyDefinition>();
+            result.AddRange(foreignKeys);
 
-            return ret2;
+            return result;
         }
 
         /// <summary>
