@@ -1,5 +1,4 @@
-Imports PribeNix.Symbiotic.CoreInterfaces
-Imports PribeNix.Symbiotic.NetStandard.CoreImplementations
+Imports PribeNix.Symbiotic
 
 Public Class SchemaFactoryDB2
     Implements ISchemaFactory
@@ -26,24 +25,24 @@ Public Class SchemaFactoryDB2
         Dim sql As ISqlQuery = m_DBTypesFactory.CreateSqlQuery("select 0 as id, Name from sysibm.systables where creator not like 'SYS%' order by name", "SchemaFactoryDB2.ObtainTables")
         sql.ShouldPerformValidation = False
         Dim loader As IObjectLoader = m_DBTypesFactory.CreateObjectLoader
-        Dim tableScheme As IList(Of TableDefinition) = loader.ObtainItems(Of TableDefinition)(m_DBTypesFactory, sql)
-        Dim columns As List(Of ISqlQuery) = New List(Of ISqlQuery)
+        Dim tables As IList(Of TableDefinition) = loader.ObtainItems(Of TableDefinition)(m_DBTypesFactory, sql)
+        Dim columnQueries As List(Of ISqlQuery) = New List(Of ISqlQuery)
 
-        ' One column query is built per table, in the same order as tableScheme. An empty table
+        ' One column query is built per table, in the same order as tables. An empty table
         ' list builds no queries.
-        For i = 0 To tableScheme.Count - 1
-            Dim schemaTable As ITableDefinition = tableScheme.Item(i)
-            Dim sql2 As ISqlQuery = ObtainColumnsSql(schemaTable.Name)
+        For i = 0 To tables.Count - 1
+            Dim schemaTable As ITableDefinition = tables.Item(i)
+            Dim columnsQuery As ISqlQuery = ObtainColumnsSql(schemaTable.Name)
             ' Tells the parallel loader which type to build from each result set, since the
             ' queries are passed untyped.
-            sql2.ReturnType = GetType(ColumnDefinition)
-            columns.Add(sql2)
+            columnsQuery.ReturnType = GetType(ColumnDefinition)
+            columnQueries.Add(columnsQuery)
         Next
         ' The result list is matched to tables by position, so index i must stay the columns of
-        ' tableScheme(i).
-        Dim colList As IList(Of System.Collections.IList) = loader.ParallelLoadItems(columns)
-        For i = 0 To tableScheme.Count - 1
-            Dim schemaTable As TableDefinition = tableScheme.Item(i)
+        ' tables(i).
+        Dim colList As IList(Of System.Collections.IList) = loader.ParallelLoadItems(columnQueries)
+        For i = 0 To tables.Count - 1
+            Dim schemaTable As TableDefinition = tables.Item(i)
             Dim cols As List(Of IColumnDefinition) = New List(Of IColumnDefinition)
             ' The cast assumes each result list holds ColumnDefinition, as set through ReturnType
             ' above.
@@ -53,7 +52,7 @@ Public Class SchemaFactoryDB2
         ' Copied into a new list because IList(Of TableDefinition) cannot be returned as IList(Of
         ' ITableDefinition).
         Dim ret As List(Of ITableDefinition) = New List(Of ITableDefinition)
-        ret.AddRange(tableScheme)
+        ret.AddRange(tables)
         Return ret
     End Function
 
@@ -89,11 +88,11 @@ where tab.type = 'T'
     and tab.tabschema not like 'SYS%'
     and tab.tabname= ?"
 
-        Dim sql2 As ISqlQuery = m_DBTypesFactory.CreateSqlQuery(sql, "ObtainColumnsSql")
-        sql2.ShouldPerformValidation = False
+        Dim query As ISqlQuery = m_DBTypesFactory.CreateSqlQuery(sql, "ObtainColumnsSql")
+        query.ShouldPerformValidation = False
         ' The table name is bound to the single ? marker rather than joined into the text.
-        sql2.CreateAndAddParameter(m_DBTypesFactory, System.Data.DbType.String, "table", tableName)
-        Return sql2
+        query.CreateAndAddParameter(m_DBTypesFactory, System.Data.DbType.String, "table", tableName)
+        Return query
     End Function
 
     Public Function ObtainColumns(table As ITableDefinition) As IList(Of IColumnDefinition) Implements ISchemaFactory.ObtainColumns
@@ -102,10 +101,10 @@ where tab.type = 'T'
         sql.CreateAndAddParameter(m_DBTypesFactory, System.Data.DbType.String, "p", "P")
         sql.CreateAndAddParameter(m_DBTypesFactory, System.Data.DbType.String, "tablenm", table.Name)
         sql.CreateAndAddParameter(m_DBTypesFactory, System.Data.DbType.String, "own", "SYSTEM")
-        Dim L As IList(Of ColumnDefinition) = m_DBTypesFactory.CreateObjectLoader.ObtainItems(Of ColumnDefinition)(m_DBTypesFactory, sql)
-        Dim r As New List(Of IColumnDefinition)
-        r.AddRange(L)
-        Return r
+        Dim columns As IList(Of ColumnDefinition) = m_DBTypesFactory.CreateObjectLoader.ObtainItems(Of ColumnDefinition)(m_DBTypesFactory, sql)
+        Dim columnList As New List(Of IColumnDefinition)
+        columnList.AddRange(columns)
+        Return columnList
     End Function
 
     ''' <summary>

@@ -1,4 +1,4 @@
-Imports PribeNix.Symbiotic.CoreInterfaces
+Imports PribeNix.Symbiotic
 <DatabaseTable("user_tables")>
 <DebuggerDisplay("TableDefinition: {m_Id} {m_Name} {m_ObjectName}")>
 Public Class TableDefinition
