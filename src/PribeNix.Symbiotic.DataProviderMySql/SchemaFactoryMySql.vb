@@ -99,13 +99,13 @@ Public Class SchemaFactoryMySql
     End Function
 
     Public Function ObtainForeignKeys() As IList(Of IForeignKeyDefinition) Implements ISchemaFactory.ObtainForeignKeys
-        Dim Str As New StringBuilder
+        Dim sql As New StringBuilder
         ' Only key column rows with a referenced table describe foreign keys. The aliases name the
         ' values read into ForeignKeyDefinition.
-        Str.Append("SELECT ke.referenced_table_name ReferencedTable, ke.table_name parenttable, ke.constraint_name " &
+        sql.Append("SELECT ke.referenced_table_name ReferencedTable, ke.table_name parenttable, ke.constraint_name " &
                    "FROM information_schema.KEY_COLUMN_USAGE ke " &
                    "WHERE ke.referenced_table_name Is Not NULL and ke.table_schema like @databaseName")
-        Dim SqlTmp As String = Str.ToString
+        Dim SqlTmp As String = sql.ToString
         Dim SqlRel = m_DBTypesFactory.CreateSqlQuery(SqlTmp, "SchemaFactoryMySql.ObtainForeignKeys")
         SqlRel.CreateAndAddParameter(m_DBTypesFactory, DbType.String, "databaseName", ObtainDatabaseNameFromConnectionString())
         Dim objectLoader = m_DBTypesFactory.CreateObjectLoader()
