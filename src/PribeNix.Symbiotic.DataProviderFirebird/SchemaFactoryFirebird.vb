@@ -35,11 +35,11 @@ Public Class SchemaFactoryFirebird
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         Dim query As ISqlQuery = m_DBTypesFactory.CreateSqlQuery("SELECT a.RDB$RELATION_NAME name FROM RDB$RELATIONS a WHERE RDB$SYSTEM_FLAG = 0 AND RDB$RELATION_TYPE = 0", "SchemaFactoryFirebird.ObtainTables")
         Dim loader As IObjectLoader = m_DBTypesFactory.CreateObjectLoader()
-        Dim returnValue As IList(Of TableDefinition) = loader.ObtainItems(Of TableDefinition)(m_DBTypesFactory, query)
+        Dim tables As IList(Of TableDefinition) = loader.ObtainItems(Of TableDefinition)(m_DBTypesFactory, query)
 
         Dim sqlQueryList As IList(Of ISqlQuery) = New List(Of ISqlQuery)()
-        For count As Integer = 0 To returnValue.Count - 1
-            Dim table As ITableDefinition = returnValue(count)
+        For i As Integer = 0 To tables.Count - 1
+            Dim table As ITableDefinition = tables(i)
             Dim columnsQuery As ISqlQuery = ObtainColumnsSql(table.Name)
             ' The cast below needs each result to be an IList(Of ColumnDefinition), or CType
             ' throws InvalidCastException.
@@ -51,19 +51,19 @@ Public Class SchemaFactoryFirebird
         ' sqlQueryList.
         Dim resultList As IList(Of IList) = loader.ParallelLoadItems(sqlQueryList)
 
-        For count As Integer = 0 To returnValue.Count - 1
-            Dim table As TableDefinition = returnValue(count)
+        For i As Integer = 0 To tables.Count - 1
+            Dim table As TableDefinition = tables(i)
             ' IList(Of T) is invariant, so the ColumnDefinition list cannot be assigned as
             ' IList(Of IColumnDefinition) and is copied.
             Dim listOfColumns As List(Of IColumnDefinition) = New List(Of IColumnDefinition)
-            listOfColumns.AddRange(CType(resultList(count), IList(Of ColumnDefinition)))
+            listOfColumns.AddRange(CType(resultList(i), IList(Of ColumnDefinition)))
             table.Columns = listOfColumns
         Next
 
         ' Copied for the same invariance reason, this time from TableDefinition to
         ' ITableDefinition.
         Dim returnList As List(Of ITableDefinition) = New List(Of ITableDefinition)()
-        returnList.AddRange(returnValue)
+        returnList.AddRange(tables)
         Return returnList
     End Function
 
